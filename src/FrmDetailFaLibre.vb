@@ -1,0 +1,4 @@
+Public Class FrmDetailFaLibre
+    Inherits Syvoza.slBons.frmDetailBon
+    Public SkipPrintOpt As Boolean
+End Class
