@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts (start) or stops (stop) what the library needs on this machine, each on 127.0.0.1:
-# MariaDB with the Detail database (db/server.sh) and the SQL Server stand-in (stubs/SqlServer, port 14330).
+# MariaDB with the Detail database (db/server.sh), the SQL Server stand-in (stubs/SqlServer, port 14330),
+# the mail stand-in (stubs/MailServer, SMTP port 2525, messages as .eml in $DETAIL_MAIL_DIR) and the printer (CUPS).
 # Logs and pids go to $DETAIL_RUN (default /tmp/detail-run).
 set -uo pipefail
 cd "$(dirname "$0")"
@@ -20,6 +21,15 @@ spawn() {
   echo "$name did not start:"; tail -n 20 "$RUN/$name.log"; return 1
 }
 
+# Printer stand-in: CUPS with the cups-pdf queue "PDF" as default printer (a print lands in $HOME/PDF/*.pdf).
+start_printer() {
+  lpstat -r 2>/dev/null | grep -q "is running" || {
+    /usr/sbin/cupsd || return 1
+    for _ in $(seq 1 50); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.1; done; }
+  lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null || return 1
+  lpstat -d 2>/dev/null | grep -q ": PDF$" || lpadmin -d PDF
+}
+
 case "${1:-start}" in
   start)
     bash db/server.sh start || exit 1
@@ -28,9 +38,13 @@ case "${1:-start}" in
       bash db/server.sh reset || exit 1
     fi
     dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q -clp:ErrorsOnly >/dev/null || exit 1
-    spawn sqlserver 14330 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 || exit 1 ;;
+    spawn sqlserver 14330 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 || exit 1
+    dotnet build stubs/MailServer/MailServer.vbproj -nologo -v q -clp:ErrorsOnly >/dev/null || exit 1
+    spawn mailserver 2525 dotnet stubs/MailServer/bin/Debug/net10.0/MailServer.dll "${DETAIL_MAIL_DIR:-/tmp/detail-mail}" 2525 || exit 1
+    start_printer || { echo "printer stand-in did not start"; exit 1; } ;;
   stop)
     for f in "$RUN"/*.pid; do [ -f "$f" ] && kill "$(cat "$f")" 2>/dev/null; rm -f "$f"; done
+    [ -f /run/cups/cupsd.pid ] && kill "$(cat /run/cups/cupsd.pid)" 2>/dev/null
     bash db/server.sh stop ;;
   *) echo "usage: services.sh start|stop"; exit 2 ;;
 esac

@@ -50,7 +50,7 @@ Public Class frmDetailFATot
         ' Client statistics are removed before the totals change and added back after the
         ' update. This applies only to client invoices and credit notes, and removal is
         ' skipped while numFact is empty.
-        If (typeFact = slBase.TypeFact.FactureClient Or typeFact = slBase.TypeFact.Avoir) Then
+        If (typeFact = slBase.TypeFact.FactureClient Or typeFact = slBase.TypeFact.AvoirCli) Then
             If numFact <> "" Then
                 cStatClient.DeleteStatFact(myIdFact)
             End If
@@ -84,7 +84,7 @@ Public Class frmDetailFATot
         e.Dispose()
         e = Nothing
 
-        If (typeFact = slBase.TypeFact.FactureClient Or typeFact = slBase.TypeFact.Avoir) Then
+        If (typeFact = slBase.TypeFact.FactureClient Or typeFact = slBase.TypeFact.AvoirCli) Then
             cStatClient.AddStatFact(myIdFact)
         End If
 

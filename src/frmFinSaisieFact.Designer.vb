@@ -1,6 +1,7 @@
 Option Strict Off
 Option Explicit On
 
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmFinSaisieFact
     Inherits Syvoza.Detail.dtBons2.frmTotFact
 

@@ -133,7 +133,7 @@ Public Class frmRechFAClient
         ' -1 is the "all modes" sentinel that BeforeFill skips. Dictionary.Add throws if a real
         ' mode already has id -1.
         lstModesRegl.Add(-1, "<Tous>")
-        Me.cbModeRegl.DataSource = New BindingSource(lstModesRegl.OrderBy(Function(x) x.Value), Nothing)
+        Me.cbModeRegl.DataSource = New BindingSource(lstModesRegl.OrderBy(Function(x) x.Value).ToList(), Nothing)
         Me.cbModeRegl.DisplayMember = "Value"
         Me.cbModeRegl.ValueMember = "Key"
         ' Starts with no payment mode filter.

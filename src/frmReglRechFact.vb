@@ -95,6 +95,38 @@ Public Class frmReglRechFact
     ''' </summary>
     Public ListFactSkip As New List(Of Integer)
 
+    ''' <summary>
+    ''' The client's unpaid invoices with a balance left (view ReglFactureClient), oldest first,
+    ''' except those of ListFactSkip. Nothing is ticked and nothing paid yet.
+    ''' </summary>
+    Protected Overrides Function FillGrid() As Integer
+        Dim n As Integer = 0
+        BeginDatabaseSearch()
+        Using cx As New SqlClient.SqlConnection(slConnect.gDBConfigMgr.cxString), _
+              cmd As New SqlClient.SqlCommand("SELECT idFact, numero, dateFact, montant, solde, libre FROM ReglFactureClient " & _
+                                              "WHERE idDest = @idClient AND solde > 0 ORDER BY dateFact, numero", cx)
+            cmd.Parameters.AddWithValue("@idClient", idClient)
+            cx.Open()
+            Using rd As SqlClient.SqlDataReader = cmd.ExecuteReader()
+                While rd.Read()
+                    If ListFactSkip.Contains(CInt(rd("idFact"))) Then Continue While
+                    If n = 0 Then EndDatabaseSearch()
+                    n += 1
+                    Dim gr As Row = fgResult.Rows.Add()
+                    gr.Item(colDef.sel) = False
+                    gr.Item(colDef.idFact) = rd("idFact")
+                    gr.Item(colDef.num) = rd("numero")
+                    gr.Item(colDef.dateFact) = rd("dateFact")
+                    gr.Item(colDef.montant) = CDbl(rd("montant"))
+                    gr.Item(colDef.solde) = CDbl(rd("solde"))
+                    gr.Item(colDef.reglement) = 0.0
+                    gr.Item(colDef.libre) = CBool(rd("libre"))
+                End While
+            End Using
+        End Using
+        Return n
+    End Function
+
     Protected Overrides Function ValidateEdit(ByVal r As Integer, ByVal c As Integer, ByVal cbState As C1.Win.C1FlexGrid.CheckEnum) As Boolean
 
         ' Only ticking or unticking is handled here; edits to other cells are accepted unchanged.

@@ -40,7 +40,7 @@ Namespace C1.Data
         Friend Function Table(name As String) As DataTable
             Dim t As DataTable = Nothing
             If Not _tables.TryGetValue(If(name, ""), t) Then
-                t = New DataTable(name) With {.Locale = Locale}
+                t = New DataTable(If(name, "")) With {.Locale = Locale}
                 _tables.Add(If(name, ""), t)
             End If
             Return t
@@ -200,7 +200,7 @@ Namespace C1.Data
     ''' <summary>A bindable list of the rows of one view (TableViewName) or table (TableName) of a data set.</summary>
     Public Class C1DataView
         Inherits Component
-        Implements ISupportInitialize, IBindingList, ITypedList
+        Implements ISupportInitialize, IBindingList, ITypedList, ICancelAddNew
         Public Property AllowAddNew As Boolean = True
         Public Property AllowDelete As Boolean = True
         Public Property BindingContextCtrl As Control
@@ -212,6 +212,7 @@ Namespace C1.Data
         Private _tableViewName As String
         Private _view As DataView
         Private ReadOnly _none As New DataTable()
+        Private _sorted As Boolean
         Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
 
         Public Property TableViewName As String
@@ -233,9 +234,13 @@ Namespace C1.Data
             If _view Is Nothing OrElse _view.Table IsNot t Then
                 If _view IsNot Nothing Then RemoveHandler _view.ListChanged, AddressOf OnRowsChanged
                 _view = New DataView(t)
+                _sorted = False
                 AddHandler _view.ListChanged, AddressOf OnRowsChanged
             End If
-            If Not String.IsNullOrEmpty(Sort) AndAlso _view.Sort <> Sort AndAlso t.Columns.Count > 0 Then _view.Sort = Sort
+            If Not _sorted AndAlso t.Columns.Count > 0 Then
+                _sorted = True
+                If Not String.IsNullOrEmpty(Sort) Then _view.Sort = Sort
+            End If
             Return _view
         End Function
 
@@ -269,6 +274,17 @@ Namespace C1.Data
         Private Function GetListName(listAccessors As PropertyDescriptor()) As String Implements ITypedList.GetListName
             Return View().Table.TableName
         End Function
+        ' Mono's CurrencyManager.EndCurrentEdit ends here without first writing the bound controls' values into the
+        ' current row (the .NET one does, and the callers rely on it): write them.
+        Private Sub EndNew(itemIndex As Integer) Implements ICancelAddNew.EndNew
+            Dim ctl = If(BindingContextCtrl, If(DataSet Is Nothing, Nothing, DataSet.BindingContextCtrl))
+            If ctl Is Nothing OrElse Count = 0 Then Return
+            For Each b As Binding In ctl.BindingContext(Me).Bindings
+                b.WriteValue()
+            Next
+        End Sub
+        Private Sub CancelNew(itemIndex As Integer) Implements ICancelAddNew.CancelNew
+        End Sub
         Private Function AddNewItem() As Object Implements IBindingList.AddNew
             Return View().AddNew()
         End Function

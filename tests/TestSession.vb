@@ -1,0 +1,12 @@
+Imports Syvoza.slCommun
+
+''' <summary>Opens the framework's session once, as the example (the host program's part) does.</summary>
+Public Module TestSession
+    Private started As Boolean
+
+    Public Sub Start()
+        If started Then Return
+        Session.Start(Cx, 1, "admin")
+        started = True
+    End Sub
+End Module
