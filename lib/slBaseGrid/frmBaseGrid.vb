@@ -156,10 +156,7 @@ Namespace slBaseGrid
                 totalRow = -1
                 resultCount = FillGrid()
                 PostFillGrid()
-                If hasTotalRow Then
-                    totalRow = fgResult.Rows.Add().Index
-                    fgResult.Rows(totalRow).Style = TotalStyle()
-                End If
+                If hasTotalRow Then AddTotalRow()
                 ComputeTotal()
             Finally
                 pbSearch.Visible = False
@@ -168,14 +165,19 @@ Namespace slBaseGrid
             EnableActionButtons(resultCount > 0)
         End Sub
 
-        Private Function TotalStyle() As CellStyle
-            Dim s As CellStyle = fgResult.Styles("Total")
-            If s Is Nothing Then
-                s = fgResult.Styles.Add("Total")
-                s.Font = New Font(fgResult.Font, FontStyle.Bold)
+        ''' <summary>The total row, in bold, without check boxes.</summary>
+        Private Sub AddTotalRow()
+            totalRow = fgResult.Rows.Add().Index
+            If fgResult.Styles("Total") Is Nothing Then
+                fgResult.Styles.Add("Total").Font = New Font(fgResult.Font, FontStyle.Bold)
+                fgResult.Styles.Add("TotalNoCheck").Format = ";"
             End If
-            Return s
-        End Function
+            fgResult.Rows(totalRow).Style = fgResult.Styles("Total")
+            For c As Integer = 0 To fgResult.Cols.Count - 1
+                Dim cr As CellRange = fgResult.GetCellRange(totalRow, c)
+                If fgResult.Cols(c).DataType Is GetType(Boolean) Then cr.Style = fgResult.Styles("TotalNoCheck")
+            Next
+        End Sub
 
         Protected Overridable Function PreProcessSearch() As Boolean
             Return True
