@@ -38,10 +38,12 @@ SELECT f.id, f.type, COALESCE(f.numero, '-1') AS numero, f.dateFact, f.montant, 
        COALESCE(f.remise, 0) AS remise, COALESCE(f.escompte, 0) AS escompte, COALESCE(f.taxePara, 0) AS taxepara,
        COALESCE(f.transportHT, 0) AS transportht, COALESCE(f.transportTVA, 0) AS transporttva, f.tvaFixe, f.etat,
        m.nom AS modeRegl, f.mention, f.qtt, f.nbrRelances, f.dateDerniereRelance,
-       p.idMag, p.idFourn, p.idSource, p.idDest
+       p.idMag, p.idFourn, p.idSource, p.idDest, src.nom AS nomSource, dst.nom AS nomDest
 FROM FactureAvoir f
 JOIN FactureParties p ON p.id = f.id
-LEFT JOIN ModeReglClient m ON m.id = f.modeRegl;
+LEFT JOIN ModeReglClient m ON m.id = f.modeRegl
+LEFT JOIN FournMag src ON src.id = p.idSource
+LEFT JOIN FournMag dst ON dst.id = p.idDest;
 
 -- montant NULL = atypical note (its total is totAtypique).
 CREATE VIEW DetailFactureBL AS
@@ -161,7 +163,8 @@ SELECT idFact, id, designation, qte, prixUnitaire, numTVA, qte * prixUnitaire AS
 FROM FactureLibreLigne;
 
 -- Client delivery note (DSBon of frmDetailBLClient; updatable in its plain LivraisonRetour columns) and its lines
--- (prixAchat = sender's purchase price, prixRevente = price charged, poids = grams of the line).
+-- (prixAchat = sender's purchase price, prixRevente = price charged, poids = grams of the line, stock = quantity of
+-- the article in the note's store from the other notes' movements).
 CREATE VIEW DetailBLClient AS
 SELECT b.id, b.type, b.idMag, b.idFourn, b.numero, b.dateLivr, COALESCE(b.remise, 0) AS remise,
        COALESCE(b.comRetro, 1) AS comRetro, b.obs, b.idFact, b.idCom, b.totAtypique, b.pointe, b.tempo, b.etatChange,
@@ -171,9 +174,12 @@ LEFT JOIN FournMag mg ON mg.id = b.idMag
 LEFT JOIN FournMag cl ON cl.id = b.idFourn;
 
 CREATE VIEW DetailBLClientLigne AS
-SELECT idLivr, id, idArt, idMod, nomFourn, nomCat, nomScat, nomMod, nomCoul AS couleur, taille, longueur, qte,
-       prixAchat, prixVente, prixFact AS prixRevente, qte * poids AS poids, lot, dateLimiteUtilisation
-FROM LigneBLDetail;
+SELECT l.idLivr, l.id, l.idArt, l.idMod, l.nomFourn, l.nomCat, l.nomScat, l.nomMod, l.nomCoul AS couleur, l.taille,
+       l.longueur, l.qte, l.prixAchat, l.prixVente, l.prixFact AS prixRevente, l.qte * l.poids AS poids, l.lot,
+       l.dateLimiteUtilisation,
+       COALESCE((SELECT SUM(s.qte) FROM MvtStock s JOIN LivraisonRetour b ON b.id = l.idLivr
+                 WHERE s.idMag = b.idMag AND s.idArt = l.idArt AND s.idBL <> l.idLivr), 0) AS stock
+FROM LigneBLDetail l;
 
 -- Client order (DSBon of frmDetailBCClient) and its lines.
 CREATE VIEW DetailBCClient AS

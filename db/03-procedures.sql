@@ -1,7 +1,7 @@
 -- Procedures. Parameter names are those the callers pass (the helpers prefix "@"); inside the bodies every column is
 -- qualified with its table alias, because an unqualified name would be read as the parameter.
 -- Called by the forms: AddFact, AddEchFact, CleanEchFact, UpdateFact, UpdateFactTot, DeleteFacture, UpdateFactRelance,
---   AddStatVFromBL, DeleteStatVFromBL, UpdateBLRemise, UpdateBLComRetro.
+--   AddStatVFromBL, DeleteStatVFromBL, UpdateBLRemise, UpdateBLComRetro; UpdateBCRemise (frmDetailBaseBC).
 -- Called by the framework helpers: NextNumBon (Utils.CalculateNumBon), AddStatFact / DeleteStatFact (cStatClient),
 --   AddLogOperation (Utils.LogOperation), AddStockFromBL (cToolsBon.DoAddStockFromBL), PoidsBL (cToolsBon.PoidsBL),
 --   GetClientFactInfo (cClientFactInfo.GetClientInfo), GetPrixTransport (transport manager GetPrice).
@@ -102,6 +102,11 @@ END //
 CREATE PROCEDURE UpdateBLRemise(IN idBL INT, IN remise DECIMAL(5,2))
 BEGIN
   UPDATE LivraisonRetour b SET b.remise = remise WHERE b.id = idBL;
+END //
+
+CREATE PROCEDURE UpdateBCRemise(IN idBC INT, IN remise DECIMAL(5,2))
+BEGIN
+  UPDATE Commande c SET c.remise = remise WHERE c.id = idBC;
 END //
 
 CREATE PROCEDURE UpdateBLComRetro(IN idBL INT, IN comRetro DECIMAL(5,2))

@@ -49,8 +49,9 @@ Public Class FrmDetailFaLibre
     Protected Overrides Sub InitializeDialog()
         Dim dr As C1.Data.C1DataRow = dvBon.Item(0)
         lblDate.Value = dr("dateFact")
-        tbNum.Value = dr("numero")
-        tbNum.ReadOnly = True
+        ' Nothing to change here: no OK button, no colour choice.
+        ReadOnlyMode = True
+        chkShowCoul.Visible = False
 
         modeDeBon = ModeBon.Client
         If CInt(dr("type")) = TypeFact.AvoirCli Then

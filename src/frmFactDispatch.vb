@@ -24,7 +24,8 @@ Public Class frmFactDispatch
         Me.idFact = idFact
         Me.totalTTC = CV.CMoney(ttc)
         Me.dvEch = dv
-        lblTitre.Text = String.Format("{0} N° {1} : {2:c} T.T.C.", CV.TypeBonText(t), numFact, totalTTC)
+        ' An invoice not numbered yet ("-1") shows no number.
+        lblTitre.Text = CV.TypeBonText(t) & If(numFact = "" OrElse numFact = "-1", "", " N° " & numFact) & String.Format(" : {0:c} T.T.C.", totalTTC)
 
         fgEch.Rows.Count = fgEch.Rows.Fixed
         For k As Integer = 0 To dv.Count - 1

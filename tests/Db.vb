@@ -50,3 +50,35 @@ Public Module Db
         Return id
     End Function
 End Module
+
+''' <summary>Articles and delivery notes made by the tests.</summary>
+Public Module Notes
+    ''' <summary>An article of a new model (category "Cat test", weight in grams) of the supplier idFourn.</summary>
+    Public Function NewArticle(model As String, poids As Integer, idFourn As Integer, Optional couleur As String = "Noir") As Integer
+        Dim cat = Insert("INSERT INTO Categorie (nom) VALUES ('Cat test')")
+        Dim idMod = Insert("INSERT INTO Modele (nom, idCat, idFourn, poids, observations) VALUES (@p0, @p1, @p2, @p3, @p4)", model, cat, idFourn, poids, "Obs " & model)
+        Dim coul = Insert("INSERT INTO Couleur (nom) VALUES (@p0)", couleur)
+        Return Insert("INSERT INTO Article (idMod, idCoul, taille) VALUES (@p0, @p1, 'M')", idMod, coul)
+    End Function
+
+    ''' <summary>A delivery note (type 1) or return (2) from the depot to idFourn, on invoice idFact, with (idArt, qte, prixAchat) lines.</summary>
+    Public Function NewNote(type As Integer, idFourn As Integer, numero As String, idFact As Object, ParamArray lines() As Object) As Integer
+        Dim id = Insert("INSERT INTO LivraisonRetour (type, idMag, idFourn, numero, dateLivr, idFact, obs) VALUES (@p0, 1, @p1, @p2, @p3, @p4, '')",
+                        type, idFourn, numero, Date.Today, idFact)
+        For i = 0 To lines.Length - 1 Step 3
+            Exec("INSERT INTO LigneBL (idLivr, idArt, qte, prixAchat, prixVente) VALUES (@p0, @p1, @p2, @p3, @p3 * 2)", id, lines(i), lines(i + 1), lines(i + 2))
+        Next
+        Return id
+    End Function
+End Module
+
+''' <summary>What the tests read back from the files the program writes.</summary>
+Public Module Files
+    ''' <summary>The text of a PDF (pdftotext, from poppler-utils).</summary>
+    Public Function PdfText(file As String) As String
+        Dim p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim text = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return text
+    End Function
+End Module

@@ -10,24 +10,31 @@ Public Module Dialogs
     Public MessageAnswer As DialogResult = DialogResult.OK
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly answerer As New Timer With {.Interval = 100}
+    Private ReadOnly shownSince As New Dictionary(Of Form, Date)
 
     Sub New()
         AddHandler answerer.Tick, Sub()
-                                      For Each f In Application.OpenForms.Cast(Of Form)().ToList()
-                                          If f.GetType().Name.Contains("MessageBox") AndAlso f.Visible Then
+                                      For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible).ToList()
+                                          If f.GetType().Name.Contains("MessageBox") Then
                                               Messages.Add(String.Join(" | ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
                                               f.DialogResult = MessageAnswer
+                                          ElseIf Not shownSince.ContainsKey(f) Then
+                                              shownSince(f) = Now
+                                          ElseIf Now - shownSince(f) > TimeSpan.FromSeconds(30) Then
+                                              ' a dialog nobody answers would block the run
+                                              failure = If(failure, New TimeoutException(f.GetType().Name & " left open"))
+                                              f.Close()
                                           End If
                                       Next
                                   End Sub
     End Sub
 
-    ''' <summary>Runs action on the first shown form of type T (inside its modal loop), then closes it unless the action did.</summary>
-    Public Sub OnShown(Of T As Form)(action As Action(Of T))
+    ''' <summary>Runs action on the first shown form of type T (and class name typeName when given) inside its modal loop, then closes it unless the action did.</summary>
+    Public Sub OnShown(Of T As Form)(action As Action(Of T), Optional typeName As String = Nothing)
         answerer.Start()
         Dim tm As New Timer With {.Interval = 100}
         AddHandler tm.Tick, Sub()
-                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso (typeName Is Nothing OrElse x.GetType().Name = typeName))
                                 If f Is Nothing Then Return
                                 tm.Stop()
                                 Try
@@ -51,8 +58,11 @@ Public Module Dialogs
         Return CType(f.Controls.Find(name, True).First(), C)
     End Function
 
+    ''' <summary>Clicks the button of that name (or, failing that, of that text).</summary>
     Public Sub Click(f As Control, name As String)
-        Find(Of Button)(f, name).PerformClick()
+        Dim b = f.Controls.Find(name, True).OfType(Of Button)().FirstOrDefault()
+        If b Is Nothing Then b = f.Controls.OfType(Of Button)().First(Function(x) x.Text = name)
+        b.PerformClick()
         Application.DoEvents()
     End Sub
 

@@ -178,6 +178,8 @@ Namespace slBaseGrid
                 .AllowEditing = False
                 .Rows(0).Style = If(.Styles("EchHeader"), .Styles.Add("EchHeader"))
                 .Rows(0).Style.Format = "MMM yyyy"
+                Dim totStyle As CellStyle = If(.Styles("EchTotal"), .Styles.Add("EchTotal"))
+                If totStyle.Font Is Nothing Then totStyle.Font = New Font(.Font, FontStyle.Bold)
                 .Item(0, 0) = "Magasin"
                 .Item(0, 1) = "Période"
                 .Cols(0).Width = 120
@@ -195,6 +197,7 @@ Namespace slBaseGrid
                         .Item(r, 1) = Choose(p, "1 - 10", "11 - 20", "21 - fin")
                         .Item(r, 2) = If(b < magCount, _mags(b), -1)
                         .Item(r, 3) = p
+                        .Rows(r).Style = If(b = magCount, totStyle, Nothing)
                     Next
                 Next
             End With

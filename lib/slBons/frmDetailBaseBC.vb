@@ -1,6 +1,5 @@
 ' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1 and §2.6): base of the
 ' order detail dialogs (a Commande row in DSBon, its lines in DSDetailBC).
-Imports System.ComponentModel
 Imports Syvoza.slBase
 Imports Syvoza.slCommun
 Imports Syvoza.slConnect
@@ -102,6 +101,7 @@ Namespace slBons
             ' lblTDateLiv, dtpLivraison
             Me.lblTDateLiv.AutoSize = True
             Me.lblTDateLiv.Location = New Point(160, 21)
+            Me.lblTDateLiv.Name = "lblTDateLiv"
             Me.lblTDateLiv.Text = "Livraison :"
             Me.dtpLivraison.Location = New Point(225, 18)
             Me.dtpLivraison.Name = "dtpLivraison"
@@ -110,6 +110,7 @@ Namespace slBons
             Me.lblRemise.AutoSize = True
             Me.lblRemise.ForeColor = Color.Blue
             Me.lblRemise.Location = New Point(10, 47)
+            Me.lblRemise.Name = "lblRemise"
             Me.lblRemise.Text = "Remise :"
             Me.tbRemise.Location = New Point(100, 44)
             Me.tbRemise.Name = "tbRemise"
@@ -124,6 +125,7 @@ Namespace slBons
             Me.lblTObs.AutoSize = True
             Me.lblTObs.ForeColor = Color.Blue
             Me.lblTObs.Location = New Point(10, 73)
+            Me.lblTObs.Name = "lblTObs"
             Me.lblTObs.Text = "Observations :"
             Me.tbObs.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
             Me.tbObs.Location = New Point(100, 70)
@@ -132,13 +134,17 @@ Namespace slBons
             ' lblTMargeGlobale, lblMargeGlobale, lblTGainGlobal, lblGainGlobal
             Me.lblTMargeGlobale.AutoSize = True
             Me.lblTMargeGlobale.Location = New Point(10, 99)
+            Me.lblTMargeGlobale.Name = "lblTMargeGlobale"
             Me.lblTMargeGlobale.Text = "Marge globale :"
             Me.lblMargeGlobale.Location = New Point(100, 96)
+            Me.lblMargeGlobale.Name = "lblMargeGlobale"
             Me.lblMargeGlobale.Size = New Size(60, 20)
             Me.lblTGainGlobal.AutoSize = True
             Me.lblTGainGlobal.Location = New Point(170, 99)
+            Me.lblTGainGlobal.Name = "lblTGainGlobal"
             Me.lblTGainGlobal.Text = "Gain global :"
             Me.lblGainGlobal.Location = New Point(245, 96)
+            Me.lblGainGlobal.Name = "lblGainGlobal"
             Me.lblGainGlobal.Size = New Size(77, 20)
             ' gbInfo: number and delivery date, discount, observations, global figures, then the derived row (margin)
             Me.gbInfo.Controls.Add(Me.lblTDateLiv)
@@ -226,6 +232,7 @@ Namespace slBons
 
         Protected Overrides Sub PostFillGrid()
             If Not Visible Then initialTotal = SumCol(ColBC.Total)
+            fgResult.AutoSizeCols()
             ChangeVisualisation()
             MyBase.PostFillGrid()
         End Sub
@@ -261,6 +268,12 @@ Namespace slBons
 
         Private Sub chkVisualisation_CheckedChanged(sender As Object, e As EventArgs) Handles chkAffichageDesPrixDachatExpediteur.CheckedChanged, chkShowCoul.CheckedChanged
             If Not initializingForm Then ChangeVisualisation()
+        End Sub
+
+        ''' <summary>The margin figures and purchase prices are printed when they are shown.</summary>
+        Protected Overrides Sub PrepareGridForPrint()
+            printOpt = New cPrintOpt With {.printPABrut = fgResult.Cols(colPAExp).Visible}
+            MyBase.PrepareGridForPrint()
         End Sub
 
         Protected Overrides Sub EndProcessPrintGrid()

@@ -1,6 +1,5 @@
 ' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1 and §2.6): base of the
 ' delivery-note detail dialogs (a LivraisonRetour row in DSBon, its lines in DSDetailBL).
-Imports System.ComponentModel
 Imports Syvoza.slBase
 Imports Syvoza.slCommun
 Imports Syvoza.slConnect
@@ -120,6 +119,7 @@ Namespace slBons
             Me.lblTObs.AutoSize = True
             Me.lblTObs.ForeColor = Color.Blue
             Me.lblTObs.Location = New Point(10, 47)
+            Me.lblTObs.Name = "lblTObs"
             Me.lblTObs.Text = "Observations :"
             ' tbObs
             Me.tbObs.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
@@ -129,13 +129,17 @@ Namespace slBons
             ' lblTMargeGlobale, lblMargeGlobale, lblTGainGlobal, lblGainGlobal
             Me.lblTMargeGlobale.AutoSize = True
             Me.lblTMargeGlobale.Location = New Point(10, 73)
+            Me.lblTMargeGlobale.Name = "lblTMargeGlobale"
             Me.lblTMargeGlobale.Text = "Marge globale :"
             Me.lblMargeGlobale.Location = New Point(100, 70)
+            Me.lblMargeGlobale.Name = "lblMargeGlobale"
             Me.lblMargeGlobale.Size = New Size(60, 20)
             Me.lblTGainGlobal.AutoSize = True
             Me.lblTGainGlobal.Location = New Point(170, 73)
+            Me.lblTGainGlobal.Name = "lblTGainGlobal"
             Me.lblTGainGlobal.Text = "Gain global :"
             Me.lblGainGlobal.Location = New Point(245, 70)
+            Me.lblGainGlobal.Name = "lblGainGlobal"
             Me.lblGainGlobal.Size = New Size(77, 20)
             ' gbInfo: number and remise/marge (derived) in row 1, observations, global figures, then the derived rows
             Me.gbInfo.Controls.Add(Me.lblTObs)
@@ -240,6 +244,7 @@ Namespace slBons
             fgResult.MergedRanges.Add(cr)
             fgResult.Cols(ColBL.Fourn).Visible = Utils.CanShowFourn()
             fgResult.Cols(ColBL.Longueur).Visible = gGlobalOptions.UseLongueur
+            fgResult.Cols(ColBL.TotalPA).Visible = Utils.CanViewPA()
         End Sub
 
         Protected Overrides Function FillGrid() As Integer
@@ -287,6 +292,7 @@ Namespace slBons
                     initialQtt += CDec(fgResult(r, ColBL.Qte))
                 Next
             End If
+            fgResult.AutoSizeCols()
             ChangeVisualisation()
             If selectAllOnInit AndAlso Not Visible AndAlso fgResult.Rows.Count > fgResult.Rows.Fixed Then
                 ' All the lines start selected.
@@ -305,6 +311,12 @@ Namespace slBons
 
         Private Sub chkVisualisation_CheckedChanged(sender As Object, e As EventArgs) Handles chkAffichageDesPrixDachatExpediteur.CheckedChanged, chkShowCoul.CheckedChanged
             If Not initializingForm Then ChangeVisualisation()
+        End Sub
+
+        ''' <summary>The margin figures and purchase prices are printed when they are shown.</summary>
+        Protected Overrides Sub PrepareGridForPrint()
+            printOpt = New cPrintOpt With {.printPABrut = fgResult.Cols(colPAExp).Visible}
+            MyBase.PrepareGridForPrint()
         End Sub
 
         Protected Overrides Sub EndProcessPrintGrid()

@@ -1,6 +1,5 @@
 ' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1 and §2.6): base of the
 ' detail dialogs of one document (invoice, delivery note, order) read from the data set DSBon.
-Imports System.ComponentModel
 Imports Syvoza.slBase
 Imports Syvoza.slBaseGrid.defs
 Imports Syvoza.slCommun
@@ -88,29 +87,36 @@ Namespace slBons
             ' lblTDate
             Me.lblTDate.AutoSize = True
             Me.lblTDate.Location = New Point(12, 13)
+            Me.lblTDate.Name = "lblTDate"
             Me.lblTDate.Text = "Date :"
             ' lblDate
             Me.lblDate.Location = New Point(110, 10)
+            Me.lblDate.Name = "lblDate"
             Me.lblDate.Size = New Size(120, 20)
             Me.lblDate.CustomFormat = "dd/MM/yyyy"
             ' lblTSource
             Me.lblTSource.AutoSize = True
             Me.lblTSource.Location = New Point(12, 37)
+            Me.lblTSource.Name = "lblTSource"
             Me.lblTSource.Text = "Emetteur :"
             ' lblSource
             Me.lblSource.Location = New Point(110, 34)
+            Me.lblSource.Name = "lblSource"
             Me.lblSource.Size = New Size(230, 20)
             ' lblTDest
             Me.lblTDest.AutoSize = True
             Me.lblTDest.Location = New Point(12, 61)
+            Me.lblTDest.Name = "lblTDest"
             Me.lblTDest.Text = "Destinataire :"
             ' lblDest
             Me.lblDest.Location = New Point(110, 58)
+            Me.lblDest.Name = "lblDest"
             Me.lblDest.Size = New Size(230, 20)
             ' lblNum
             Me.lblNum.AutoSize = True
             Me.lblNum.ForeColor = Color.Blue
             Me.lblNum.Location = New Point(10, 21)
+            Me.lblNum.Name = "lblNum"
             Me.lblNum.Text = "N° :"
             ' tbNum
             Me.tbNum.Location = New Point(50, 18)

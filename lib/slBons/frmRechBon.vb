@@ -144,7 +144,7 @@ Namespace slBons
             Else
                 idDest = -1
             End If
-            idMag = If(chkAllMag.Checked, -1, gMagSelector.SelectedElemId)
+            idMag = If(chkAllMag.Checked OrElse gMagSelector.AllElemSelected, -1, gMagSelector.SelectedElemId)
             Return MyBase.PreProcessSearch()
         End Function
 

@@ -1,0 +1,128 @@
+Imports C1.Win.C1FlexGrid
+Imports Syvoza.slBase
+Imports Syvoza.slCommun.defs
+Imports Syvoza.Detail.dtBons2
+
+''' <summary>Jobs 7 to 9: the invoice detail, its totals and due dates, its print and PDF.</summary>
+Public Class InvoiceDetailTests
+    Public Sub New()
+        TestSession.Start()
+    End Sub
+
+    ''' <summary>A client invoice (TTC 240, HT 200) of two notes of one line each (2 x 50), and its client.</summary>
+    Private Shared Function NewClientInvoice(numero As String, ByRef client As Integer) As Integer
+        client = NewClient("Client " & numero, "client" & numero & "@test.local")
+        Dim fact = NewInvoice(5, numero, 240D, client, ht:=200D)
+        Dim art = NewArticle("Robe " & numero, 300, client)
+        NewNote(1, client, numero & "1", fact, art, 2, 50D)
+        NewNote(1, client, numero & "2", fact, art, 2, 50D)
+        Return fact
+    End Function
+
+    Private Shared Function Column(g As C1FlexGrid, col As Integer) As List(Of String)
+        Return Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed).Select(Function(r) CStr(g(r, col))).ToList()
+    End Function
+
+    <Fact>
+    Public Sub InvoiceShowsNotesModelTotalAndBalanceAndSavesItsState()
+        Dim client As Integer
+        Dim fact = NewClientInvoice("9601", client)
+        NewPayment(client, 60D, fact, 60D)
+        Using f As New FrmDetailFa()
+            OnShown(Of FrmDetailFa)(Sub(d)
+                                        Assert.Equal({"96011", "96012"}, Column(Find(Of C1FlexGrid)(d, "fgResult"), 0).OrderBy(Function(n) n))
+                                        Dim m = Find(Of C1FlexGrid)(d, "fgCumulModel")
+                                        Assert.Equal("Total H.T.", CStr(m(m.Rows.Count - 1, 1)))
+                                        Assert.Equal(200.0, CDbl(m(m.Rows.Count - 1, 9)), 2)
+                                        Assert.Contains((180).ToString("c"), Find(Of Label)(d, "lblSoldeRegl").Text)
+                                        Find(Of ComboBox)(d, "cbEtat").SelectedValue = 2
+                                        Click(d, "btOK")
+                                    End Sub)
+            Assert.Equal(DialogResult.OK, f.ShowDialog(fact))
+            Check()
+        End Using
+        Assert.Equal(2, CInt(Exec("SELECT etat FROM FactureAvoir WHERE id = @p0", fact)))
+    End Sub
+
+    <Fact>
+    Public Sub NumberCheckRefusesAUsedNumber()
+        Dim client As Integer
+        Dim fact = NewClientInvoice("9602", client)
+        NewInvoice(5, "5", 10D, client)
+        Exec("UPDATE NumBons SET numero = 100 WHERE type = 1 AND idSrc = 1")
+        For Each entry In {"5", "6"}
+            Messages.Clear()
+            Using f As New FrmDetailFa()
+                OnShown(Of FrmDetailFa)(Sub(d)
+                                            OnShown(Of Form)(Sub(p)
+                                                                 p.Controls.OfType(Of TextBox)().First().Text = entry
+                                                                 Click(p, "OK")
+                                                             End Sub, "frmInput")
+                                            Click(d, "btChangeNum")
+                                            Click(d, "btOK")
+                                        End Sub)
+                f.ShowDialog(fact)
+                Check()
+            End Using
+            Dim used = entry = "5"
+            Assert.Equal(used, Messages.Count > 0)
+            Assert.Equal(If(used, "9602", "6"), CStr(Exec("SELECT numero FROM FactureAvoir WHERE id = @p0", fact)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub NewTotalsAreWrittenThroughUpdateFactTot()
+        Dim client As Integer
+        Dim fact = NewClientInvoice("9603", client)
+        ' FrmDetailFa hands the invoice's VAT amounts, kept as they are (fixed VAT)
+        gTVAMgr.InitTVATable()
+        gTVAMgr.AddAmountFromPos(1, 40)
+        Using f As New frmDetailFATot()
+            OnShown(Of frmDetailFATot)(Sub(d)
+                                           Find(Of C1.Win.C1Input.C1NumericEdit)(d, "tbPRemise").Value = 0.1
+                                           Click(d, "btOK")
+                                       End Sub)
+            Assert.Equal(DialogResult.OK, f.ShowDialog(fact, "9603", TypeFact.FactCli, 200, 0, 0, 0, 0, 0, True))
+            Check()
+        End Using
+        Assert.Equal(10D, CDec(Exec("SELECT remise FROM FactureAvoir WHERE id = @p0", fact)))
+        Assert.Equal(220D, CDec(Exec("SELECT montant FROM FactureAvoir WHERE id = @p0", fact)))
+    End Sub
+
+    <Fact>
+    Public Sub CancelledEntryDeletesTheInvoiceAndFreesItsNotes()
+        Dim client As Integer
+        Dim fact = NewClientInvoice("9604", client)
+        Exec("UPDATE FactureAvoir SET montant = 0 WHERE id = @p0", fact)
+        MessageAnswer = DialogResult.No
+        Try
+            Using f As New FrmDetailFa()
+                ' entry mode asks for the totals first
+                OnShown(Of frmDetailFATot)(Sub(t) Click(t, "btOK"))
+                OnShown(Of FrmDetailFa)(Sub(d) Click(d, "btClose"))
+                f.ShowDialog(fact)
+                Check()
+            End Using
+        Finally
+            MessageAnswer = DialogResult.OK
+        End Try
+        Assert.Equal(0, CInt(Exec("SELECT COUNT(*) FROM FactureAvoir WHERE id = @p0", fact)))
+        Assert.Equal(0, CInt(Exec("SELECT COUNT(*) FROM LivraisonRetour WHERE idFact = @p0", fact)))
+    End Sub
+
+    <Fact>
+    Public Sub InvoiceSavedAsPdfHoldsItsNumberLinesAndTotal()
+        Dim client As Integer
+        Dim fact = NewClientInvoice("9605", client)
+        Dim pdf = IO.Path.Combine(IO.Path.GetTempPath(), "facture9605.pdf")
+        IO.File.Delete(pdf)
+        Using f As New FrmDetailFa()
+            f.OutputFile = pdf
+            f.ShowDialog(fact, Syvoza.slBaseGrid.defs.AutoPrintMode.pdfoutput)
+        End Using
+        Dim text = PdfText(pdf)
+        Assert.Contains("9605", text)
+        Assert.Contains("Robe 9605", text)
+        Assert.Contains("Total H.T.", text)
+    End Sub
+End Class
