@@ -17,6 +17,8 @@ Module Program
         If args.Length = 0 Then Console.WriteLine(Usage) : Return 2
         Application.EnableVisualStyles()
         Session.Start(Nothing, CInt(ConfigurationManager.AppSettings("Depot")), ConfigurationManager.AppSettings("User"))
+        ' the host's Data folder, where the client search writes the invoices it mails
+        IO.Directory.CreateDirectory(IO.Path.Combine(Application.StartupPath, "Data"))
         Dim inv = CultureInfo.InvariantCulture
         Select Case args(0).ToLowerInvariant()
             Case "rechfa" : Call New frmRechFA().ShowDialog()

@@ -48,9 +48,10 @@ Public Class InvoiceDetailTests
     Public Sub NumberCheckRefusesAUsedNumber()
         Dim client As Integer
         Dim fact = NewClientInvoice("9602", client)
-        NewInvoice(5, "5", 10D, client)
-        Exec("UPDATE NumBons SET numero = 100 WHERE type = 1 AND idSrc = 1")
-        For Each entry In {"5", "6"}
+        Dim usedNum = CStr(NewInvoice(5, "0", 10D, client)), freeNum = CStr(fact + 100000)
+        Exec("UPDATE FactureAvoir SET numero = id WHERE id = @p0", CInt(usedNum))
+        Exec("UPDATE NumBons SET numero = 999999 WHERE type = 1 AND idSrc = 1")
+        For Each entry In {usedNum, freeNum}
             Messages.Clear()
             Using f As New FrmDetailFa()
                 OnShown(Of FrmDetailFa)(Sub(d)
@@ -64,9 +65,9 @@ Public Class InvoiceDetailTests
                 f.ShowDialog(fact)
                 Check()
             End Using
-            Dim used = entry = "5"
+            Dim used = entry = usedNum
             Assert.Equal(used, Messages.Count > 0)
-            Assert.Equal(If(used, "9602", "6"), CStr(Exec("SELECT numero FROM FactureAvoir WHERE id = @p0", fact)))
+            Assert.Equal(If(used, "9602", freeNum), CStr(Exec("SELECT numero FROM FactureAvoir WHERE id = @p0", fact)))
         Next
     End Sub
 
@@ -111,7 +112,7 @@ Public Class InvoiceDetailTests
     End Sub
 
     <Fact>
-    Public Sub InvoiceSavedAsPdfHoldsItsNumberLinesAndTotal()
+    Public Sub InvoiceIsSavedAsPdfAndMailed()
         Dim client As Integer
         Dim fact = NewClientInvoice("9605", client)
         Dim pdf = IO.Path.Combine(IO.Path.GetTempPath(), "facture9605.pdf")
@@ -124,5 +125,33 @@ Public Class InvoiceDetailTests
         Assert.Contains("9605", text)
         Assert.Contains("Robe 9605", text)
         Assert.Contains("Total H.T.", text)
+        ' mailed from the dialog (right click on Imprimer) to the client's invoicing address
+        Dim mails = IO.Directory.GetFiles("/tmp/detail-mail").Length
+        Using f As New FrmDetailFa()
+            OnShown(Of FrmDetailFa)(Sub(d) Find(Of Button)(d, "btPrint").ContextMenuStrip.Items(0).PerformClick())
+            f.ShowDialog(fact)
+            Check()
+        End Using
+        Dim last = IO.Directory.GetFiles("/tmp/detail-mail").OrderBy(Function(x) IO.File.GetLastWriteTime(x)).Last()
+        Assert.Equal(mails + 1, IO.Directory.GetFiles("/tmp/detail-mail").Length)
+        Assert.Contains("client9605@test.local", IO.File.ReadAllText(last))
+        Assert.Contains("application/pdf", IO.File.ReadAllText(last))
+    End Sub
+
+    <Fact>
+    Public Sub InternalInvoiceToItselfAsksForTheRecipient()
+        Dim fact = NewInvoice(3, "9606", 50D, 1)
+        Dim pdf = IO.Path.Combine(IO.Path.GetTempPath(), "facture9606.pdf")
+        Using f As New FrmDetailFa()
+            OnShown(Of frmFactSortieStock)(Sub(d)
+                                               Find(Of TextBox)(d, "tbNom").Text = "Jean Martin"
+                                               Find(Of TextBox)(d, "tbSociete").Text = "Société Sortie"
+                                               Click(d, "btValider")
+                                           End Sub)
+            f.OutputFile = pdf
+            f.ShowDialog(fact, Syvoza.slBaseGrid.defs.AutoPrintMode.pdfoutput)
+            Check()
+        End Using
+        Assert.Contains("Société Sortie", PdfText(pdf))
     End Sub
 End Class

@@ -7,6 +7,8 @@ Public Module TestSession
     Public Sub Start()
         If started Then Return
         Session.Start(Cx, 1, "admin")
+        ' the host application's Data folder, where the client search writes the invoices it mails
+        IO.Directory.CreateDirectory(IO.Path.Combine(Application.StartupPath, "Data"))
         started = True
     End Sub
 End Module

@@ -68,6 +68,10 @@ Namespace slBaseGrid
             btPrint.Text = "Imprimer"
             btPrint.SetBounds(530, 430, 75, 23)
             btPrint.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
+            ' the other outputs of the document: right click on Imprimer
+            btPrint.ContextMenuStrip = New ContextMenuStrip()
+            btPrint.ContextMenuStrip.Items.Add("Envoyer par e-mail", Nothing, Sub() EmailGrid())
+            btPrint.ContextMenuStrip.Items.Add("Enregistrer en PDF", Nothing, Sub() SavePdfGrid())
             btClose.Name = "btClose"
             btClose.Text = "Fermer"
             btClose.SetBounds(611, 430, 75, 23)
