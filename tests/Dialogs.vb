@@ -73,6 +73,15 @@ Public Module Dialogs
 
     ''' <summary>A double-click on the control.</summary>
     Public Sub DoubleClick(c As Control)
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Raise(c, "OnDoubleClick")
+    End Sub
+
+    ''' <summary>A click on the control (a check box toggles).</summary>
+    Public Sub UserClick(c As Control)
+        Raise(c, "OnClick")
+    End Sub
+
+    Private Sub Raise(c As Control, method As String)
+        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {GetType(EventArgs)}, Nothing).Invoke(c, {EventArgs.Empty})
     End Sub
 End Module

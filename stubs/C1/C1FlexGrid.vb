@@ -151,6 +151,15 @@ Namespace C1.Win.C1FlexGrid
         Public Property KeyActionEnter As KeyActionEnum = KeyActionEnum.MoveDown
         Public Property SelectionMode As SelectionModeEnum
         Public Property StyleInfo As String
+        ''' <summary>The columns kept in a form's resources; here only their count ("7").</summary>
+        Public Property ColumnInfo As String
+            Get
+                Return CStr(_Cols.Count)
+            End Get
+            Set(value As String)
+                If Not String.IsNullOrEmpty(value) Then _Cols.Count = CInt(value.Split(","c)(0))
+            End Set
+        End Property
         Public Property SubtotalPosition As SubtotalPositionEnum = SubtotalPositionEnum.BelowData
 #End Region
         Public Property AllowMerging As AllowMergingEnum

@@ -1,0 +1,65 @@
+Imports Syvoza.Detail.dtBons2
+Imports Syvoza.Detail.dtCateg
+Imports Syvoza.slBaseGrid.defs
+
+''' <summary>Jobs 10 and 11: a client delivery note and a client order.</summary>
+Public Class NoteOrderTests
+    Public Sub New()
+        TestSession.Start()
+    End Sub
+
+    ''' <summary>Answers the next prompt of cTools with text.</summary>
+    Private Shared Sub Answer(text As String)
+        OnShown(Of Form)(Sub(p)
+                             p.Controls.OfType(Of TextBox)().First().Text = text
+                             Click(p, "OK")
+                         End Sub, "frmInput")
+    End Sub
+
+    <Fact>
+    Public Sub NoteDiscountRewritesItsStatisticsAndTheZoneSetsTheTransport()
+        Dim client = NewClient("Client livraison")
+        Dim art = NewArticle("Veste livraison", 300, client)
+        Dim bl = NewNote(1, client, "9801", Nothing, art, 2, 50D)
+        Using f As New frmDetailBLClient()
+            OnShown(Of frmDetailBLClient)(Sub(d)
+                                              Assert.Equal("600 g", Find(Of Label)(d, "lblPoids").Text)
+                                              Answer("15")
+                                              Click(d, "btChangeRemise")
+                                              OnShown(Of frmSelectZone)(Sub(z)
+                                                                            z.Controls.OfType(Of ListBox)().First().SelectedValue = 1
+                                                                            Click(z, "OK")
+                                                                        End Sub)
+                                              Click(d, "btRefreshTransport")
+                                              Assert.Equal(gTransportManager.GetPrice(1, 600D).ToString("c"), Find(Of Label)(d, "lblTransport").Text)
+                                          End Sub)
+            f.ShowDialog(bl, AutoPrintMode.None)
+            Check()
+        End Using
+        Assert.Equal(15D, CDec(Exec("SELECT remise FROM LivraisonRetour WHERE id = @p0", bl)))
+        Assert.Equal(1, CInt(Exec("SELECT idZoneTransport FROM LivraisonRetour WHERE id = @p0", bl)))
+        ' statistics rewritten at the price charged (50 less 15 %), and the change logged
+        Assert.Equal(85D, CDec(Exec("SELECT SUM(montantPV) FROM StatV WHERE idBL = @p0", bl)))
+        Assert.Equal(1, CInt(Exec("SELECT COUNT(*) FROM JournalOperation WHERE idBon = @p0 AND typeOp = 2", bl)))
+    End Sub
+
+    <Fact>
+    Public Sub OrderMarginPriorityAndDiscountAreSaved()
+        Dim client = NewClient("Client commande")
+        Dim art = NewArticle("Pull commande", 200, client)
+        Dim bc = Insert("INSERT INTO Commande (idMag, idFourn, numero, dateCom, comRetro) VALUES (1, @p0, '9901', @p1, 1.5)", client, Date.Today)
+        Exec("INSERT INTO LigneCommande (idCom, idArt, qte, prixAchat, prixVente) VALUES (@p0, @p1, 3, 20, 40)", bc, art)
+        Using f As New frmDetailBCClient()
+            OnShown(Of frmDetailBCClient)(Sub(d)
+                                              Answer("2")
+                                              Click(d, "btChangeMarge")
+                                              UserClick(Find(Of CheckBox)(d, "chkPrioritaire"))
+                                              Answer("10")
+                                              Click(d, "btChangeRemise")
+                                          End Sub)
+            f.ShowDialog(bc)
+            Check()
+        End Using
+        Assert.Equal("2.00|1|10.00", CStr(Exec("SELECT CONCAT(comRetro, '|', prioritaire, '|', remise) FROM Commande WHERE id = @p0", bc)))
+    End Sub
+End Class
