@@ -30,6 +30,8 @@ Public Class frmRechBonClient
     Public Sub New()
         ' Cet appel est requis par le concepteur.
         InitializeComponent()
+        ' The client searches pick among the clients (gClientSelector feeds their filters).
+        elemSel.Selector = Syvoza.slCommun.defs.gClientSelector
     End Sub
 #End Region
 

@@ -45,6 +45,32 @@ Public Class InvoiceDetailTests
     End Sub
 
     <Fact>
+    Public Sub DueDatesSpreadInTheDetailAreWrittenBack()
+        Dim client As Integer
+        Dim fact = NewClientInvoice("9607", client)
+        Dim other = NewInvoice(5, "9608", 10D, client)
+        Exec("INSERT INTO EchFact (idFact, dateEch, montant) VALUES (@p0, @p2, 240), (@p1, @p2, 10)", fact, other, Date.Today)
+        Using f As New FrmDetailFa()
+            OnShown(Of FrmDetailFa)(Sub(d)
+                                        ' only the invoice's own due date is listed
+                                        Assert.Equal(1, Find(Of C1.Win.C1List.C1List)(d, "lstEch").ListCount)
+                                        OnShown(Of frmFactDispatch)(Sub(disp)
+                                                                        Dim g = Find(Of C1FlexGrid)(disp, "fgEch")
+                                                                        g(g.Rows.Count - 1, 1) = 100.0
+                                                                        Click(disp, "btAdd")
+                                                                        Click(disp, "btOK")
+                                                                    End Sub)
+                                        Click(d, "btDispatch")
+                                        Click(d, "btOK")
+                                    End Sub)
+            Assert.Equal(DialogResult.OK, f.ShowDialog(fact))
+            Check()
+        End Using
+        Assert.Equal("100.00|140.00", CStr(Exec("SELECT GROUP_CONCAT(montant ORDER BY dateEch, id SEPARATOR '|') FROM EchFact WHERE idFact = @p0", fact)))
+        Assert.Equal(10D, CDec(Exec("SELECT montant FROM EchFact WHERE idFact = @p0", other)))
+    End Sub
+
+    <Fact>
     Public Sub NumberCheckRefusesAUsedNumber()
         Dim client As Integer
         Dim fact = NewClientInvoice("9602", client)

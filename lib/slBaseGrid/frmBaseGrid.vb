@@ -90,6 +90,9 @@ Namespace slBaseGrid
 #Region "Dialog start"
         Protected Overrides Sub OnLoad(e As EventArgs)
             MyBase.OnLoad(e)
+            ' the result group stays above and left of Fermer, whatever size the derived form gives the dialog
+            gbResult.Width = Math.Min(gbResult.Width, btClose.Right - gbResult.Left)
+            gbResult.Height = Math.Min(gbResult.Height, btClose.Top - 6 - gbResult.Top)
             If DesignMode OrElse _initialized Then Return
             InitializeDialog()
             PostInitializeDialog()
