@@ -72,6 +72,10 @@ Public Class ClientSearchTests
                            Assert.Equal({f1, f2}, ids.Select(Function(x) CInt(x)).OrderBy(Function(x) x))
                            ' balances 90 + 80, less the 20 of the payment not allocated
                            Assert.Equal(150.0, CDbl(Find(Of C1.Win.C1Input.C1Label)(d, "lblSolde").Value), 2)
+                           ' grouped by client: one subtotal row for the client, the balance unchanged
+                           UserClick(Find(Of CheckBox)(d, "chkGroup"))
+                           Assert.Equal(1, Enumerable.Range(0, g.Rows.Count).Count(Function(r) g.Rows(r).IsNode))
+                           Assert.Equal(150.0, CDbl(Find(Of C1.Win.C1Input.C1Label)(d, "lblSolde").Value), 2)
                        End Sub)
     End Sub
 

@@ -37,6 +37,36 @@ Public Class SupplierSearchTests
     End Sub
 
     <Fact>
+    Public Sub DeletedInvoiceIsLoggedAndFreesItsNotes()
+        Dim supplier = Insert("INSERT INTO FournMag (nom, typeFM) VALUES ('Fournisseur suppression', 1)")
+        Dim fact = NewInvoice(1, "9411", 300D, supplier)
+        Dim bl = NewNote(1, supplier, "9411", fact)
+        MessageAnswer = DialogResult.Yes
+        Try
+            Using f As New frmRechFA()
+                OnShown(Of frmRechFA)(Sub(d)
+                                          Find(Of RadioButton)(d, "rbFournMag").Checked = True
+                                          Find(Of ComboBox)(d, "cbFournMag").SelectedValue = supplier
+                                          Click(d, "btSearch")
+                                          Dim g = Find(Of C1FlexGrid)(d, "fgResult")
+                                          g.Row = Enumerable.Range(g.Rows.Fixed, g.Rows.Count - 1).First(Function(r) Equals(g(r, frmRechFA.colDef.id), fact))
+                                          g.Col = frmRechFA.colDef.selection
+                                          PressKey(g, Keys.Space)
+                                          Click(d, "btDelete")
+                                          Assert.DoesNotContain("9411", Numbers(g, frmRechFA.colDef.numero))
+                                      End Sub)
+                f.ShowDialog()
+                Check()
+            End Using
+        Finally
+            MessageAnswer = DialogResult.OK
+        End Try
+        Assert.Equal(0, CInt(Exec("SELECT COUNT(*) FROM FactureAvoir WHERE id = @p0", fact)))
+        Assert.True(IsDBNull(Exec("SELECT idFact FROM LivraisonRetour WHERE id = @p0", bl)))
+        Assert.Equal(1, CInt(Exec("SELECT COUNT(*) FROM JournalOperation WHERE idBon = @p0 AND typeOp = 3", fact)))
+    End Sub
+
+    <Fact>
     Public Sub DueDatesOfOneStoreAndPeriodAddUpAndOpenTheDueDateSearch()
         Dim supplier = Insert("INSERT INTO FournMag (nom, typeFM) VALUES ('Fournisseur échéances', 1)")
         Dim fact = NewInvoice(1, "9501", 150D, supplier)
