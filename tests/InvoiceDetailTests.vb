@@ -117,6 +117,26 @@ Public Class InvoiceDetailTests
     End Sub
 
     <Fact>
+    Public Sub EntryGivesTheInvoiceItsNumberAndItsClientsDueDate()
+        Dim client As Integer
+        Dim fact = NewClientInvoice("9610", client)
+        Exec("UPDATE FactureAvoir SET montant = 0, numero = '-1' WHERE id = @p0", fact)
+        Dim last = CInt(Exec("SELECT numero FROM NumBons WHERE type = 1 AND idSrc = 1"))
+        Using f As New FrmDetailFa()
+            OnShown(Of frmDetailFATot)(Sub(t) Click(t, "btOK"))
+            OnShown(Of FrmDetailFa)(Sub(d)
+                                        Find(Of CheckBox)(d, "chkPrint").Checked = False
+                                        Click(d, "btOK")
+                                    End Sub)
+            Assert.Equal(DialogResult.OK, f.ShowDialog(fact))
+            Check()
+        End Using
+        Assert.Equal(CStr(last + 1), CStr(Exec("SELECT numero FROM FactureAvoir WHERE id = @p0", fact)))
+        ' the client pays at 30 days
+        Assert.Equal(Date.Today.AddDays(30), CDate(Exec("SELECT dateEch FROM EchFact WHERE idFact = @p0", fact)))
+    End Sub
+
+    <Fact>
     Public Sub CancelledEntryDeletesTheInvoiceAndFreesItsNotes()
         Dim client As Integer
         Dim fact = NewClientInvoice("9604", client)
