@@ -132,8 +132,8 @@ Public Class ClientSearchTests
         Dim eml = IO.File.ReadAllText(IO.Directory.GetFiles("/tmp/detail-mail").OrderBy(Function(x) IO.File.GetLastWriteTime(x)).Last())
         Assert.Equal(mails + 1, IO.Directory.GetFiles("/tmp/detail-mail").Length)
         Assert.Contains("relance@test.local", eml)
-        Assert.Contains("9703_97031.pdf", eml)
-        Assert.Contains("9703_97032.pdf", eml)
+        Assert.Contains("filename=9703_97031.pdf", eml)
+        Assert.Contains("filename=9703_97032.pdf", eml)
         ' both printed on the printer (cups-pdf writes its files a moment later)
         Dim t = Date.Now
         While PrintedFiles() < printed + 2 AndAlso (Date.Now - t).TotalSeconds < 30

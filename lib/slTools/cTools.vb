@@ -156,7 +156,8 @@ Namespace slTools
                     If Not String.IsNullOrEmpty(cc) Then m.CC.Add(cc)
                     If attachments IsNot Nothing Then
                         For Each f As String In attachments
-                            m.Attachments.Add(New Attachment(f))
+                            ' named after the file alone, also for a path written with backslashes
+                            m.Attachments.Add(New Attachment(f) With {.Name = f.Substring(f.LastIndexOfAny({"\"c, "/"c}) + 1)})
                         Next
                     End If
                     c.Send(m)
