@@ -44,17 +44,22 @@ Public Class EntryJobsTests
         End Using
     End Sub
 
+    ''' <summary>In the due-date dialog that opens next: first on the last line (a new one when addLine), the rest on a new line, OK.</summary>
+    Public Shared Sub SpreadNextDueDates(first As Double, addLine As Boolean)
+        OnShown(Of frmFactDispatch)(Sub(disp)
+                                        Dim g = Find(Of C1FlexGrid)(disp, "fgEch")
+                                        If addLine Then Click(disp, "btAdd")
+                                        g(g.Rows.Count - 1, 1) = first
+                                        Click(disp, "btAdd")
+                                        Click(disp, "btOK")
+                                    End Sub)
+    End Sub
+
     <Fact>
     Public Sub EndOfEntrySavesTheInvoiceWithItsDueDates()
         Using f As New frmFinSaisieFact()
             OnShown(Of frmFinSaisieFact)(Sub(d)
-                                             OnShown(Of frmFactDispatch)(Sub(disp)
-                                                                             Dim g = Find(Of C1FlexGrid)(disp, "fgEch")
-                                                                             Click(disp, "btAdd")
-                                                                             g(g.Rows.Count - 1, 1) = 60.0
-                                                                             Click(disp, "btAdd")
-                                                                             Click(disp, "btOK")
-                                                                         End Sub)
+                                             SpreadNextDueDates(60.0, True)
                                              Click(d, "btDispatch")
                                              Click(d, "btOK")
                                          End Sub)

@@ -54,12 +54,7 @@ Public Class InvoiceDetailTests
             OnShown(Of FrmDetailFa)(Sub(d)
                                         ' only the invoice's own due date is listed
                                         Assert.Equal(1, Find(Of C1.Win.C1List.C1List)(d, "lstEch").ListCount)
-                                        OnShown(Of frmFactDispatch)(Sub(disp)
-                                                                        Dim g = Find(Of C1FlexGrid)(disp, "fgEch")
-                                                                        g(g.Rows.Count - 1, 1) = 100.0
-                                                                        Click(disp, "btAdd")
-                                                                        Click(disp, "btOK")
-                                                                    End Sub)
+                                        EntryJobsTests.SpreadNextDueDates(100.0, False)
                                         Click(d, "btDispatch")
                                         Click(d, "btOK")
                                     End Sub)
