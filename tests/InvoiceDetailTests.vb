@@ -28,8 +28,12 @@ Public Class InvoiceDetailTests
         Dim client As Integer
         Dim fact = NewClientInvoice("9601", client)
         NewPayment(client, 60D, fact, 60D)
+        Exec("UPDATE FactureAvoir SET etat = 1, modeRegl = 2 WHERE id = @p0", fact)
         Using f As New FrmDetailFa()
             OnShown(Of FrmDetailFa)(Sub(d)
+                                        ' the stored state (en portefeuille) and payment mode (Chèque) are shown
+                                        Assert.Equal(1, CInt(Find(Of ComboBox)(d, "cbEtat").SelectedValue))
+                                        Assert.Equal("Chèque", Find(Of ComboBox)(d, "cbModeRegl").Text)
                                         Assert.Equal({"96011", "96012"}, Column(Find(Of C1FlexGrid)(d, "fgResult"), 0).OrderBy(Function(n) n))
                                         Dim m = Find(Of C1FlexGrid)(d, "fgCumulModel")
                                         Assert.Equal("Total H.T.", CStr(m(m.Rows.Count - 1, 1)))
@@ -41,7 +45,7 @@ Public Class InvoiceDetailTests
             Assert.Equal(DialogResult.OK, f.ShowDialog(fact))
             Check()
         End Using
-        Assert.Equal(2, CInt(Exec("SELECT etat FROM FactureAvoir WHERE id = @p0", fact)))
+        Assert.Equal("2|2", CStr(Exec("SELECT CONCAT(etat, '|', modeRegl) FROM FactureAvoir WHERE id = @p0", fact)))
     End Sub
 
     <Fact>
@@ -118,15 +122,19 @@ Public Class InvoiceDetailTests
         Exec("UPDATE FactureAvoir SET montant = 0, numero = '-1' WHERE id = @p0", fact)
         Dim last = CInt(Exec("SELECT numero FROM NumBons WHERE type = 1 AND idSrc = 1"))
         Using f As New FrmDetailFa()
-            OnShown(Of frmDetailFATot)(Sub(t) Click(t, "btOK"))
-            OnShown(Of FrmDetailFa)(Sub(d)
-                                        Find(Of CheckBox)(d, "chkPrint").Checked = False
-                                        Click(d, "btOK")
-                                    End Sub)
+            ' the detail loads behind the totals it asks first
+            OnShown(Of frmDetailFATot)(Sub(t)
+                                           Click(t, "btOK")
+                                           OnShown(Of FrmDetailFa)(Sub(d)
+                                                                       Find(Of CheckBox)(d, "chkPrint").Checked = False
+                                                                       Click(d, "btOK")
+                                                                   End Sub)
+                                       End Sub)
             Assert.Equal(DialogResult.OK, f.ShowDialog(fact))
             Check()
         End Using
         Assert.Equal(CStr(last + 1), CStr(Exec("SELECT numero FROM FactureAvoir WHERE id = @p0", fact)))
+        Assert.Contains("N°" & (last + 1), CStr(Exec("SELECT texte FROM JournalOperation WHERE idBon = @p0", fact)))
         ' the client pays at 30 days
         Assert.Equal(Date.Today.AddDays(30), CDate(Exec("SELECT dateEch FROM EchFact WHERE idFact = @p0", fact)))
     End Sub
@@ -140,8 +148,10 @@ Public Class InvoiceDetailTests
         Try
             Using f As New FrmDetailFa()
                 ' entry mode asks for the totals first
-                OnShown(Of frmDetailFATot)(Sub(t) Click(t, "btOK"))
-                OnShown(Of FrmDetailFa)(Sub(d) Click(d, "btClose"))
+                OnShown(Of frmDetailFATot)(Sub(t)
+                                               Click(t, "btOK")
+                                               OnShown(Of FrmDetailFa)(Sub(d) Click(d, "btClose"))
+                                           End Sub)
                 f.ShowDialog(fact)
                 Check()
             End Using

@@ -122,6 +122,7 @@ Namespace slBons
             Me.tbNum.Location = New Point(50, 18)
             Me.tbNum.Name = "tbNum"
             Me.tbNum.Size = New Size(100, 20)
+            Me.tbNum.DataBindings.Add(New Binding("Value", Me.dvBon, "numero", True))
             ' pbColis
             Me.pbColis.Anchor = AnchorStyles.Top Or AnchorStyles.Right
             Me.pbColis.Location = New Point(302, 14)
@@ -221,11 +222,15 @@ Namespace slBons
         Public Overloads Function ShowDialog(idDuBon As Integer, Optional aPrintMode As AutoPrintMode = AutoPrintMode.None) As DialogResult
             IdBon = idDuBon
             PrintMode = aPrintMode
+            ' a shown dialog's bound controls get their values once it is initialized (OnLoad)
+            If PrintMode = AutoPrintMode.None Then BindingContext(dvBon).SuspendBinding()
             LoadBon()
             If PrintMode = AutoPrintMode.None Then LoadDialogOptions()
             InitializeDialog()
-            LoadDialog()
-            initializingForm = False
+            If PrintMode <> AutoPrintMode.None Then
+                LoadDialog()
+                initializingForm = False
+            End If
 
             Select Case PrintMode
                 Case AutoPrintMode.automaticprint
@@ -288,7 +293,16 @@ Namespace slBons
         Protected Overrides Sub EnableActionButtons(ByVal enable As Boolean)
         End Sub
 
-        ''' <summary>Runs once the grid is filled, before the dialog is shown or printed.</summary>
+        ''' <summary>A shown dialog: the bound controls take the row's values, then LoadDialog runs.</summary>
+        Protected Overrides Sub OnLoad(e As EventArgs)
+            MyBase.OnLoad(e)
+            BindingContext(dvBon).ResumeBinding()
+            CType(BindingContext(dvBon), CurrencyManager).Refresh()
+            LoadDialog()
+            initializingForm = False
+        End Sub
+
+        ''' <summary>Runs once the grid is filled, when the dialog loads or before it is printed.</summary>
         Protected Overridable Sub LoadDialog()
         End Sub
 

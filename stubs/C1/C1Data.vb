@@ -246,7 +246,20 @@ Namespace C1.Data
 
         Private Sub OnRowsChanged(sender As Object, e As ListChangedEventArgs)
             RaiseEvent ListChanged(Me, e)
+            ' Mono's CurrencyManager shows a changed current row in the bound controls only while it edits it (the .NET
+            ' one always does, and the callers rely on it): show it.
+            Dim m = Manager()
+            If e.ListChangedType <> ListChangedType.ItemChanged OrElse m Is Nothing OrElse m.Position <> e.NewIndex Then Return
+            For Each b As Binding In m.Bindings
+                b.ReadValue()
+            Next
         End Sub
+
+        ''' <summary>The binding manager of this view on the form given by BindingContextCtrl, or Nothing.</summary>
+        Private Function Manager() As BindingManagerBase
+            Dim ctl = If(BindingContextCtrl, If(DataSet Is Nothing, Nothing, DataSet.BindingContextCtrl))
+            Return If(ctl Is Nothing, Nothing, ctl.BindingContext(Me))
+        End Function
 
         Public ReadOnly Property Count As Integer Implements ICollection.Count
             Get
@@ -277,9 +290,9 @@ Namespace C1.Data
         ' Mono's CurrencyManager.EndCurrentEdit ends here without first writing the bound controls' values into the
         ' current row (the .NET one does, and the callers rely on it): write them.
         Private Sub EndNew(itemIndex As Integer) Implements ICancelAddNew.EndNew
-            Dim ctl = If(BindingContextCtrl, If(DataSet Is Nothing, Nothing, DataSet.BindingContextCtrl))
-            If ctl Is Nothing OrElse Count = 0 Then Return
-            For Each b As Binding In ctl.BindingContext(Me).Bindings
+            Dim m = Manager()
+            If m Is Nothing OrElse Count = 0 Then Return
+            For Each b As Binding In m.Bindings
                 b.WriteValue()
             Next
         End Sub

@@ -151,13 +151,16 @@ Namespace C1.Win.C1FlexGrid
         Public Property KeyActionEnter As KeyActionEnum = KeyActionEnum.MoveDown
         Public Property SelectionMode As SelectionModeEnum
         Public Property StyleInfo As String
-        ''' <summary>The columns kept in a form's resources; here only their count ("7").</summary>
+        ''' <summary>The columns kept in a form's resources; here their count and, when given, their width ("7,104").</summary>
         Public Property ColumnInfo As String
             Get
-                Return CStr(_Cols.Count)
+                Return _Cols.Count & "," & _Cols.DefaultSize
             End Get
             Set(value As String)
-                If Not String.IsNullOrEmpty(value) Then _Cols.Count = CInt(value.Split(","c)(0))
+                If String.IsNullOrEmpty(value) Then Return
+                Dim v = value.Split(","c)
+                _Cols.Count = CInt(v(0))
+                If v.Length > 1 Then _Cols.DefaultSize = CInt(v(1))
             End Set
         End Property
         Public Property SubtotalPosition As SubtotalPositionEnum = SubtotalPositionEnum.BelowData
