@@ -53,6 +53,9 @@ Public Class NoteOrderTests
             OnShown(Of frmDetailBCClient)(Sub(d)
                                               Answer("2")
                                               Click(d, "btChangeMarge")
+                                              ' the new margin shows at once: 20 x 2 a piece, gain 3 x 20
+                                              Assert.Equal(40D, CDec(Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(d, "fgResult")(1, 9)))
+                                              Assert.Equal(60D.ToString("c"), Find(Of Label)(d, "lblGainGlobal").Text)
                                               UserClick(Find(Of CheckBox)(d, "chkPrioritaire"))
                                               Answer("10")
                                               Click(d, "btChangeRemise")

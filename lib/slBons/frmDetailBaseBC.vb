@@ -44,10 +44,23 @@ Namespace slBons
         Protected Friend WithEvents dtpLivraison As C1.Win.C1Input.C1DateEdit
         Protected Friend WithEvents lblTDateLiv As Label
         Protected Friend WithEvents chkAffichageDesPrixDachatExpediteur As CheckBox
+        Protected Friend WithEvents chkProForma As CheckBox
 #End Region
 
-        ''' <summary>Resale price = purchase price x coefRemiseMarge (margin reduced by the discount).</summary>
-        Protected coefRemiseMarge As Double = 1
+        ''' <summary>
+        ''' Resale price = purchase price x coefRemiseMarge (margin reduced by the discount); a change once the grid is
+        ''' filled recomputes the resale columns and totals.
+        ''' </summary>
+        Protected Property coefRemiseMarge As Double
+            Get
+                Return _coefRemiseMarge
+            End Get
+            Set(value As Double)
+                _coefRemiseMarge = value
+                If Not initializingForm Then SetTotalCols()
+            End Set
+        End Property
+        Private _coefRemiseMarge As Double = 1
         Protected coefChanged As Boolean
         ''' <summary>Column of the public price (0 = none; set, not read) and of the sender's purchase price.</summary>
         Protected colPVM As Integer
@@ -95,6 +108,7 @@ Namespace slBons
             Me.DSDetailBC = New C1.Data.C1DataSet()
             Me.dvDetailBC = New C1.Data.C1DataView()
             Me.chkAffichageDesPrixDachatExpediteur = New CheckBox()
+            Me.chkProForma = New CheckBox()
             Me.gbInfo.SuspendLayout()
             Me.szDialog.SuspendLayout()
             Me.SuspendLayout()
@@ -177,11 +191,17 @@ Namespace slBons
             Me.chkAffichageDesPrixDachatExpediteur.Location = New Point(12, 88)
             Me.chkAffichageDesPrixDachatExpediteur.Name = "chkAffichageDesPrixDachatExpediteur"
             Me.chkAffichageDesPrixDachatExpediteur.Text = "Afficher les prix d'achat expéditeur"
+            ' chkProForma: the print shows the invoice addresses instead of the delivery header
+            Me.chkProForma.AutoSize = True
+            Me.chkProForma.Location = New Point(12, 111)
+            Me.chkProForma.Name = "chkProForma"
+            Me.chkProForma.Text = "Pro forma"
             ' gbResult
             Me.gbResult.Location = New Point(12, 158)
             Me.gbResult.Size = New Size(670, 317)
             Me.gbResult.Text = "Articles"
             Me.szDialog.Controls.Add(Me.chkAffichageDesPrixDachatExpediteur)
+            Me.szDialog.Controls.Add(Me.chkProForma)
             Me.gbInfo.ResumeLayout(False)
             Me.gbInfo.PerformLayout()
             Me.szDialog.ResumeLayout(False)
@@ -270,9 +290,9 @@ Namespace slBons
             If Not initializingForm Then ChangeVisualisation()
         End Sub
 
-        ''' <summary>The margin figures and purchase prices are printed when they are shown.</summary>
+        ''' <summary>The margin figures and purchase prices are printed when they are shown; pro forma when ticked.</summary>
         Protected Overrides Sub PrepareGridForPrint()
-            printOpt = New cPrintOpt With {.printPABrut = fgResult.Cols(colPAExp).Visible}
+            printOpt = New cPrintOpt With {.printPABrut = fgResult.Cols(colPAExp).Visible, .proFormat = chkProForma.Checked}
             MyBase.PrepareGridForPrint()
         End Sub
 
@@ -309,7 +329,6 @@ Namespace slBons
             Dim marge As Double = If(oldPerc < 100, coefRemiseMarge / (1 - oldPerc / 100), CDbl(dvBon(0)("comRetro")))
             tbRemise.Value = perc
             coefRemiseMarge = marge * (1 - perc / 100)
-            SetTotalCols()
         End Sub
 #End Region
 

@@ -1,6 +1,6 @@
 ' Stand-ins for the input controls the forms use, written from their callers in src/: a value label, text,
-' numeric and date boxes holding Value As Object (DBNull when empty, ValueChanged also on code-set values,
-' two-way data binding on Value), drop-down items and a split button showing them.
+' numeric and date boxes holding Value As Object (DBNull when empty, from blank text only with EmptyAsNull,
+' ValueChanged also on code-set values, two-way data binding on Value), drop-down items and a split button showing them.
 Option Strict Off
 Imports System.ComponentModel
 Imports System.Globalization
@@ -154,6 +154,8 @@ Namespace C1.Win.C1Input
         Public Event ValueChanged As EventHandler
 
         Public Property DataType As Type = GetType(String)
+        ''' <summary>Blank text is committed as DBNull only when set; otherwise a number box takes 0, another box keeps its value.</summary>
+        Public Property EmptyAsNull As Boolean
         Public Property VisualStyle As VisualStyle
         Public Property VisualStyleBaseStyle As VisualStyle
         Public Property BorderColor As Color
@@ -210,6 +212,7 @@ Namespace C1.Win.C1Input
         Private Function Commit() As Boolean
             Dim nv As Object = Nothing
             If Not TryCoerce(Text, DataType, nv) Then Return False
+            If nv Is DBNull.Value AndAlso Not EmptyAsNull Then nv = If(IsNumericType(DataType), Convert.ChangeType(0, DataType), _value)
             Dim ranges = PostValidation.Intervals.Where(Function(x) x IsNot Nothing).ToList()
             If nv IsNot DBNull.Value AndAlso ranges.Count > 0 AndAlso Not ranges.Any(Function(x) x.Contains(nv)) Then Return False
             SetValue(nv, False)
