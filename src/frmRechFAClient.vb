@@ -331,7 +331,8 @@ Public Class frmRechFAClient
             Dim groupedInvoices = (From r In myDc.Reglement
                                   Group Join f In myDc.Regl_Facts On r.id Equals f.idRegl Into reglFact = Group
                                   From ff In reglFact.DefaultIfEmpty
-                                  Select r.idClient,
+                                  Select r.id,
+                                         r.idClient,
                                          r.montant,
                                          paid = If(ff Is Nothing,
                                                    0D,
@@ -611,7 +612,7 @@ Public Class frmRechFAClient
                 Next
                 ' Line breaks, including those added by AppendLine, become <br> after the table is
                 ' inserted.
-                Dim msgFull As String = _defaultRelanceMessage.Replace("[tableau]", tableauRelance.ToString()).Replace(vbCrLf, "<br>")
+                Dim msgFull As String = _defaultRelanceMessage.Replace("[tableau]", tableauRelance.ToString()).Replace(vbCrLf, "<br>").Replace(vbLf, "<br>")
                 Dim r = cMailSend.SendMail(mail, _defaultRelanceSubject, msgFull, Nothing, "", True)
                 If Not r Is Nothing Then
                     s += String.Format("Envoi du mail à {0} échoué:", cl) + vbCrLf

@@ -24,9 +24,9 @@ Public Class ClientSearchTests
     End Function
 
     ''' <summary>Opens the search on the client's rows (due-date filter on), runs action, closes.</summary>
-    Private Shared Sub Search(client As Integer, action As Action(Of frmRechFAClient, C1FlexGrid))
+    Private Shared Sub Search(client As Integer, action As Action(Of frmRechFAClient, C1FlexGrid), Optional other As Integer = 0)
         gClientSelector.Reload()
-        gClientSelector.SelectElems(client)
+        gClientSelector.SelectElems(client, other)
         Try
             Using f As New frmRechFAClient()
                 OnShown(Of frmRechFAClient)(Sub(d)
@@ -67,15 +67,17 @@ Public Class ClientSearchTests
         Dim f1, f2 As Integer
         Dim client = NewClientWithInvoices("9701", f1, f2)
         NewPayment(client, 50D, f1, 30D)
+        NewPayment(client, 10D)
+        NewPayment(client, 10D)
         Search(client, Sub(d, g)
                            Dim ids = Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed).Select(Function(r) g(r, frmRechFAClient.colDef.id)).Where(Function(x) x IsNot Nothing).ToList()
                            Assert.Equal({f1, f2}, ids.Select(Function(x) CInt(x)).OrderBy(Function(x) x))
-                           ' balances 90 + 80, less the 20 of the payment not allocated
-                           Assert.Equal(150.0, CDbl(Find(Of C1.Win.C1Input.C1Label)(d, "lblSolde").Value), 2)
+                           ' balances 90 + 80, less the 20 of the payment not allocated and the two payments of 10
+                           Assert.Equal(130.0, CDbl(Find(Of C1.Win.C1Input.C1Label)(d, "lblSolde").Value), 2)
                            ' grouped by client: one subtotal row for the client, the balance unchanged
                            UserClick(Find(Of CheckBox)(d, "chkGroup"))
                            Assert.Equal(1, Enumerable.Range(0, g.Rows.Count).Count(Function(r) g.Rows(r).IsNode))
-                           Assert.Equal(150.0, CDbl(Find(Of C1.Win.C1Input.C1Label)(d, "lblSolde").Value), 2)
+                           Assert.Equal(130.0, CDbl(Find(Of C1.Win.C1Input.C1Label)(d, "lblSolde").Value), 2)
                        End Sub)
     End Sub
 
@@ -109,12 +111,28 @@ Public Class ClientSearchTests
     Public Sub SelectionIsMailedPrintedAndExportedAsOnePdf()
         Dim f1, f2 As Integer
         Dim client = NewClientWithInvoices("9703", f1, f2)
+        ' a client without an address, whose invoice is reported and not mailed
+        Dim noMail = NewClient("C14 sans adresse")
+        Exec("INSERT INTO EchFact (idFact, dateEch, montant) VALUES (@p0, @p1, 50)", NewInvoice(5, "97041", 50D, noMail), Date.Today)
+        Dim report = ""
         Dim merged = IO.Path.Combine(IO.Path.GetTempPath(), "selection9703.pdf")
         IO.File.Delete(merged)
         Dim printed = PrintedFiles()
         Dim mails = IO.Directory.GetFiles("/tmp/detail-mail").Length
         Search(client, Sub(d, g)
                            TickAll(g)
+                           OnShown(Of Syvoza.slTools.frmMailContent)(Sub(m)
+                                                                         m.Subject = "Factures 9703"
+                                                                         m.Message = "Vos factures"
+                                                                         Click(m, "OK")
+                                                                     End Sub)
+                           OnShown(Of Syvoza.slTools.frmExtendedMessage)(Sub(x) report = x.Controls.OfType(Of RichTextBox)().First().Text)
+                           Choose(d, "Envoyer par e-mail")
+                           ' offered again the next time; cancelled, nothing is sent
+                           OnShown(Of Syvoza.slTools.frmMailContent)(Sub(m)
+                                                                         Assert.Equal("Factures 9703|Vos factures", m.Subject & "|" & m.Message)
+                                                                         Click(m, "Annuler")
+                                                                     End Sub)
                            Choose(d, "Envoyer par e-mail")
                            OnShown(Of FrmPrintFactOptions)(Sub(o) Click(o, "btOK"))
                            Choose(d, "Imprimer")
@@ -123,22 +141,25 @@ Public Class ClientSearchTests
                                                 Click(s, "Save")
                                             End Sub, "DialogForm")
                            Choose(d, "Exporter")
-                       End Sub)
+                       End Sub, noMail)
+        Assert.Contains("adresse invalide", report)
         Dim text = PdfText(merged)
         Assert.Contains("97031", text)
         Assert.Contains("97032", text)
-        Assert.Equal(2, text.Split(ChrW(12)).Count(Function(p) p.Trim().Length > 0))
+        Assert.Equal(3, text.Split(ChrW(12)).Count(Function(p) p.Trim().Length > 0))
         ' one mail to the client's address with both invoices attached
         Dim eml = IO.File.ReadAllText(IO.Directory.GetFiles("/tmp/detail-mail").OrderBy(Function(x) IO.File.GetLastWriteTime(x)).Last())
         Assert.Equal(mails + 1, IO.Directory.GetFiles("/tmp/detail-mail").Length)
         Assert.Contains("relance@test.local", eml)
+        Assert.Contains("Subject: Factures 9703", eml)
+        Assert.Contains(Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes("Vos factures")), eml)
         Assert.Contains("filename=9703_97031.pdf", eml)
         Assert.Contains("filename=9703_97032.pdf", eml)
-        ' both printed on the printer (cups-pdf writes its files a moment later)
+        ' all printed on the printer (cups-pdf writes its files a moment later)
         Dim t = Date.Now
-        While PrintedFiles() < printed + 2 AndAlso (Date.Now - t).TotalSeconds < 30
+        While PrintedFiles() < printed + 3 AndAlso (Date.Now - t).TotalSeconds < 30
             Threading.Thread.Sleep(500)
         End While
-        Assert.Equal(printed + 2, PrintedFiles())
+        Assert.Equal(printed + 3, PrintedFiles())
     End Sub
 End Class

@@ -169,6 +169,7 @@ Public Class InvoiceDetailTests
         ' mailed from the dialog (right click on Imprimer) to the client's invoicing address
         Dim mails = IO.Directory.GetFiles("/tmp/detail-mail").Length
         Using f As New FrmDetailFa()
+            OnShown(Of Syvoza.slTools.frmMailContent)(Sub(m) Click(m, "OK"))
             OnShown(Of FrmDetailFa)(Sub(d) Find(Of Button)(d, "btPrint").ContextMenuStrip.Items(0).PerformClick())
             f.ShowDialog(fact)
             Check()

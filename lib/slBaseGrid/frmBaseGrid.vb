@@ -135,7 +135,7 @@ Namespace slBaseGrid
             Select Case t
                 Case cGridColDesc.gridColType.Money, cGridColDesc.gridColType.CTMoney, cGridColDesc.gridColType.dMoney
                     c.DataType = GetType(Double) : c.Format = "C"
-                Case cGridColDesc.gridColType.double, cGridColDesc.gridColType.CTDecimal, cGridColDesc.gridColType.CTDecEch
+                Case cGridColDesc.gridColType.double, cGridColDesc.gridColType.CTDecimal
                     c.DataType = GetType(Double) : c.Format = "#,##0.00"
                 Case cGridColDesc.gridColType.CTQuantity
                     c.DataType = GetType(Decimal) : c.Format = "#,##0.##"
@@ -146,7 +146,8 @@ Namespace slBaseGrid
                 Case cGridColDesc.gridColType.CTDateTime
                     c.DataType = GetType(Date) : c.Format = "dd/MM/yyyy HH:mm"
                 Case cGridColDesc.gridColType.Boolean, cGridColDesc.gridColType.bool, cGridColDesc.gridColType.CTBool,
-                     cGridColDesc.gridColType.check, cGridColDesc.gridColType.Selection, cGridColDesc.gridColType.dBit
+                     cGridColDesc.gridColType.check, cGridColDesc.gridColType.Selection, cGridColDesc.gridColType.dBit,
+                     cGridColDesc.gridColType.CTDecEch
                     c.DataType = GetType(Boolean)
                 Case Else
                     c.DataType = GetType(String)
@@ -287,7 +288,7 @@ Namespace slBaseGrid
                 cp.SavePdf(file)
                 Dim err As String = cMailSend.SendMailsWithAttachements(
                     New Dictionary(Of String, List(Of String)) From {{dest, New List(Of String) From {file}}},
-                    printOptions.docTitle, printOptions.docTitle & " en pièce jointe.")
+                    (printOptions.docTitle), printOptions.docTitle & " en pièce jointe.")
                 If Not String.IsNullOrEmpty(err) Then SyvozaMessage.Show(err, "Envoi par e-mail")
             Finally
                 Directory.Delete(dir, True)

@@ -161,6 +161,7 @@ Namespace slTools
                         Next
                     End If
                     c.Send(m)
+                    m.Attachments.Dispose() ' Mono's MailMessage.Dispose leaves the attached files open
                 End Using
                 Return Nothing
             Catch ex As Exception
@@ -169,11 +170,18 @@ Namespace slTools
         End Function
 
         ''' <summary>
-        ''' One mail per address with its files attached (line breaks of the message become &lt;br&gt;). Returns "" when
-        ''' all are sent, else one error line per failed address; Nothing when there was nothing to send.
+        ''' Asks the subject and message (frmMailContent, prefilled with subject and message, which get the accepted
+        ''' ones), then sends one mail per address with its files attached (line breaks of the message become
+        ''' &lt;br&gt;). Returns "" when all are sent, else one error line per failed address; Nothing when there was
+        ''' nothing to send or the user cancelled.
         ''' </summary>
-        Public Shared Function SendMailsWithAttachements(mails As Dictionary(Of String, List(Of String)), subject As String, message As String) As String
+        Public Shared Function SendMailsWithAttachements(mails As Dictionary(Of String, List(Of String)), ByRef subject As String, ByRef message As String) As String
             If mails Is Nothing OrElse mails.Count = 0 Then Return Nothing
+            Using frm As New frmMailContent With {.Subject = subject, .Message = message}
+                If frm.ShowDialog() = DialogResult.Cancel Then Return Nothing
+                subject = frm.Subject
+                message = frm.Message
+            End Using
             Dim errors As New Text.StringBuilder()
             Dim body As String = If(message, "").Replace(vbCrLf, "<br>").Replace(vbLf, "<br>")
             For Each kv As KeyValuePair(Of String, List(Of String)) In mails

@@ -182,7 +182,6 @@ Namespace C1.Win.C1FlexGrid
 
         Friend Sub SetCell(r As Row, col As Integer, value As Object)
             CheckCol(col)
-            If value Is DBNull.Value Then value = Nothing
             If r.Index >= _Rows.Fixed Then value = _Cols(col).Coerce(value)
             If value Is Nothing Then r._data.Remove(col) Else r._data(col) = value
             If _update = 0 Then Invalidate()
@@ -1012,7 +1011,7 @@ Namespace C1.Win.C1FlexGrid
             End Get
         End Property
         Friend Function Coerce(v As Object) As Object
-            If v Is Nothing OrElse DataType Is Nothing OrElse DataType Is GetType(Object) OrElse DataType.IsInstanceOfType(v) Then Return v
+            If v Is Nothing OrElse v Is DBNull.Value OrElse DataType Is Nothing OrElse DataType Is GetType(Object) OrElse DataType.IsInstanceOfType(v) Then Return v
             If TypeOf v Is String AndAlso CStr(v).Trim().Length = 0 Then Return Nothing
             Try
                 Return Convert.ChangeType(v, If(Nullable.GetUnderlyingType(DataType), DataType), CultureInfo.CurrentCulture)
