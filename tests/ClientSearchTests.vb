@@ -42,11 +42,6 @@ Public Class ClientSearchTests
         End Try
     End Sub
 
-    Private Shared Function PrintedFiles() As Integer
-        Dim dir = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
-        Return If(IO.Directory.Exists(dir), IO.Directory.GetFiles(dir, "*.pdf").Length, 0)
-    End Function
-
     ''' <summary>Chooses the entry of the selection button whose text starts with text.</summary>
     Private Shared Sub Choose(d As Form, text As String)
         Find(Of C1.Win.C1Input.C1SplitButton)(d, "btSelectionSplit").Items.First(Function(i) i.Text.StartsWith(text)).PerformClick()
@@ -155,11 +150,7 @@ Public Class ClientSearchTests
         Assert.Contains(Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes("Vos factures")), eml)
         Assert.Contains("filename=9703_97031.pdf", eml)
         Assert.Contains("filename=9703_97032.pdf", eml)
-        ' all printed on the printer (cups-pdf writes its files a moment later)
-        Dim t = Date.Now
-        While PrintedFiles() < printed + 3 AndAlso (Date.Now - t).TotalSeconds < 30
-            Threading.Thread.Sleep(500)
-        End While
-        Assert.Equal(printed + 3, PrintedFiles())
+        ' all printed on the printer
+        Assert.Equal(printed + 3, PrintedFiles(printed + 3))
     End Sub
 End Class

@@ -74,6 +74,21 @@ End Module
 
 ''' <summary>What the tests read back from the files the program writes.</summary>
 Public Module Files
+    ''' <summary>The files printed on the cups-pdf printer, once there are expected (it writes them a moment later) or after 30 s.</summary>
+    Public Function PrintedFiles(Optional expected As Integer = 0) As Integer
+        Dim dir = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF"), t = Date.Now
+        Do
+            Dim n = If(IO.Directory.Exists(dir), IO.Directory.GetFiles(dir, "*.pdf").Length, 0)
+            If n >= expected OrElse (Date.Now - t).TotalSeconds > 30 Then Return n
+            Threading.Thread.Sleep(500)
+        Loop
+    End Function
+
+    ''' <summary>The text of the last mail sent.</summary>
+    Public Function LastMail() As String
+        Return IO.File.ReadAllText(IO.Directory.GetFiles("/tmp/detail-mail").OrderBy(Function(x) IO.File.GetLastWriteTime(x)).Last())
+    End Function
+
     ''' <summary>The text of a PDF (pdftotext, from poppler-utils).</summary>
     Public Function PdfText(file As String) As String
         Dim p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", "-layout """ & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})

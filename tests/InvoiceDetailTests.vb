@@ -166,16 +166,29 @@ Public Class InvoiceDetailTests
     Public Sub InvoiceIsSavedAsPdfAndMailed()
         Dim client As Integer
         Dim fact = NewClientInvoice("9605", client)
-        Dim pdf = IO.Path.Combine(IO.Path.GetTempPath(), "facture9605.pdf")
+        Exec("UPDATE FactureAvoir SET remise = 10 WHERE id = @p0", fact)
+        Dim pdf = IO.Path.Combine(IO.Path.GetTempPath(), "facture9605.pdf"), logo = IO.Path.Combine(IO.Path.GetTempPath(), "logo9605.png")
         IO.File.Delete(pdf)
-        Using f As New FrmDetailFa()
-            f.OutputFile = pdf
-            f.ShowDialog(fact, Syvoza.slBaseGrid.defs.AutoPrintMode.pdfoutput)
+        Using b As New Bitmap(40, 20)
+            b.Save(logo, Imaging.ImageFormat.Png)
         End Using
+        ' with a logo set at the left of the header
+        gGlobalOptions.LogoPosition = cGlobalOptions.PositionLogo.Gauche
+        gGlobalOptions.LogoFile = logo
+        Try
+            Using f As New FrmDetailFa()
+                f.OutputFile = pdf
+                f.ShowDialog(fact, Syvoza.slBaseGrid.defs.AutoPrintMode.pdfoutput)
+            End Using
+        Finally
+            gGlobalOptions.LogoPosition = cGlobalOptions.PositionLogo.Absent
+        End Try
         Dim text = PdfText(pdf)
         Assert.Contains("9605", text)
         Assert.Contains("Robe 9605", text)
         Assert.Contains("Total H.T.", text)
+        Assert.Contains("10,00 %", text)
+        Assert.Contains("/Subtype/Image", IO.File.ReadAllText(pdf))
         ' mailed from the dialog (right click on Imprimer) to the client's invoicing address
         Dim mails = IO.Directory.GetFiles("/tmp/detail-mail").Length
         Using f As New FrmDetailFa()

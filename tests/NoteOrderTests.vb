@@ -18,7 +18,7 @@ Public Class NoteOrderTests
 
     <Fact>
     Public Sub NoteDiscountRewritesItsStatisticsAndTheZoneSetsTheTransport()
-        Dim client = NewClient("Client livraison")
+        Dim client = NewClient("Client livraison", "livraison9801@test.local")
         Dim art = NewArticle("Veste livraison", 300, client)
         Dim bl = NewNote(1, client, "9801", Nothing, art, 2, 50D)
         Using f As New frmDetailBLClient()
@@ -32,10 +32,14 @@ Public Class NoteOrderTests
                                                                         End Sub)
                                               Click(d, "btRefreshTransport")
                                               Assert.Equal(gTransportManager.GetPrice(1, 600D).ToString("c"), Find(Of Label)(d, "lblTransport").Text)
+                                              ' mailed to the client's billing address
+                                              OnShown(Of Syvoza.slTools.frmMailContent)(Sub(m) Click(m, "OK"))
+                                              Find(Of Button)(d, "btPrint").ContextMenuStrip.Items(0).PerformClick()
                                           End Sub)
             f.ShowDialog(bl, AutoPrintMode.None)
             Check()
         End Using
+        Assert.Contains("To: livraison9801@test.local", LastMail())
         Assert.Equal(15D, CDec(Exec("SELECT remise FROM LivraisonRetour WHERE id = @p0", bl)))
         Assert.Equal(1, CInt(Exec("SELECT idZoneTransport FROM LivraisonRetour WHERE id = @p0", bl)))
         ' statistics rewritten at the price charged (50 less 15 %), and the change logged

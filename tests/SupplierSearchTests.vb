@@ -30,10 +30,26 @@ Public Class SupplierSearchTests
                                       Dim g = Find(Of C1FlexGrid)(d, "fgResult")
                                       Assert.Equal({"9401", "9402"}, Numbers(g, frmRechFA.colDef.numero).Where(Function(n) n.StartsWith("94")).OrderBy(Function(n) n))
                                       Assert.Equal(200.0, CDbl(Find(Of C1.Win.C1Input.C1Label)(d, "lblSolde").Value), 2)
+                                      ' the list is printed from the preview's print button
+                                      OnShown(Of PrintPreviewDialog)(Sub(p)
+                                                                         Dim bar = p.Controls.OfType(Of ToolBar)().First()
+                                                                         GetType(ToolBar).GetMethod("OnButtonClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, {New ToolBarButtonClickEventArgs(bar.Buttons(0))})
+                                                                     End Sub)
+                                      Click(d, "btPrint")
+                                      ' and mailed to the address typed for it
+                                      OnShown(Of Form)(Sub(p)
+                                                           p.Controls.OfType(Of TextBox)().First().Text = "compta9401@test.local"
+                                                           Click(p, "OK")
+                                                       End Sub, "frmInput")
+                                      OnShown(Of Syvoza.slTools.frmMailContent)(Sub(m) Click(m, "OK"))
+                                      Find(Of Button)(d, "btPrint").ContextMenuStrip.Items(0).PerformClick()
                                   End Sub)
+            Dim printed = PrintedFiles()
             f.ShowDialog()
             Check()
+            Assert.Equal(printed + 1, PrintedFiles(printed + 1))
         End Using
+        Assert.Contains("To: compta9401@test.local", LastMail())
     End Sub
 
     <Fact>

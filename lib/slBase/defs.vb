@@ -184,6 +184,8 @@ Namespace slBase
             Droite = 1
         End Enum
         Public Property LogoPosition As PositionLogo = CType([Enum].Parse(GetType(PositionLogo), AppSetting("LogoPosition", "Absent"), True), PositionLogo)
+        ''' <summary>Image file of the logo (relative to the program's folder; "" = none).</summary>
+        Public Property LogoFile As String = AppSetting("LogoFile", "")
         ''' <summary>Type of the quantity columns (whole quantities).</summary>
         Public Property QttType As System.Type = GetType(Integer)
         Public Property UseLongueur As Boolean = CBool(AppSetting("UseLongueur", "True"))

@@ -4,6 +4,7 @@
 ' and the print pipeline (CGridPrinter: preview / print, PDF, mail).
 Imports System.IO
 Imports C1.Win.C1FlexGrid
+Imports Syvoza.slBase
 Imports Syvoza.slCommun
 Imports Syvoza.slTools
 
@@ -269,13 +270,10 @@ Namespace slBaseGrid
             End Try
         End Sub
 
-        ''' <summary>Mails the document as a PDF file, titled printOptions.docTitle, to GetEmailDestination().</summary>
+        ''' <summary>Mails the document as a PDF file, titled printOptions.docTitle, to GetEmailDestination() (asked when unknown).</summary>
         Protected Overridable Sub EmailGrid()
             Dim dest As String = GetEmailDestination()
-            If String.IsNullOrEmpty(dest) Then
-                SyvozaMessage.Show("Aucune adresse e-mail de destination n'est connue.", "Envoi par e-mail")
-                Return
-            End If
+            If String.IsNullOrEmpty(dest) AndAlso Not frmInput.Ask("Adresse e-mail de destination :", dest, False, 100) Then Return
             Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(dir)
             Try
@@ -323,6 +321,9 @@ Namespace slBaseGrid
             printOptions.NbrPrint = Math.Max(1, NbrPrint)
             cp = New CGridPrinter(printOptions)
             cp.SetTitle(title)
+            If IncludeLogoInHeader() AndAlso gGlobalOptions.LogoPosition <> cGlobalOptions.PositionLogo.Absent AndAlso gGlobalOptions.LogoFile.Length > 0 Then
+                cp.AddImage(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, gGlobalOptions.LogoFile), gGlobalOptions.LogoPosition = cGlobalOptions.PositionLogo.Droite)
+            End If
             PrintHeader()
             If Not skipGridPrint Then cp.AddGrid(fgResult, CGridPrinter.PrintGridPosition.CurrentPrint)
             PostPrintGrid()
@@ -348,7 +349,7 @@ Namespace slBaseGrid
             _hiddenForPrint.Clear()
         End Sub
 
-        ''' <summary>The header asks for the company logo (no logo image exists in the project's options yet).</summary>
+        ''' <summary>The header holds the company logo (gGlobalOptions.LogoFile at LogoPosition, unless Absent).</summary>
         Protected Overridable Function IncludeLogoInHeader() As Boolean
             Return False
         End Function

@@ -311,6 +311,11 @@ Namespace slBons
             ShowBonInfo()
         End Sub
 
+        ''' <summary>The document is mailed to the destination's billing address.</summary>
+        Protected Overrides Function GetEmailDestination() As String
+            Return If(destInfo Is Nothing, "", destInfo.eMailFacturation)
+        End Function
+
         Protected Overrides Sub LoadDialogOptions()
             MyBase.LoadDialogOptions()
             gDialogOptMgr.GetOption(Me, chkShowCoul, chkShowCoul.Checked)

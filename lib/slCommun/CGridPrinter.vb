@@ -39,11 +39,12 @@ Namespace slCommun
 
         Private Class Block
             Public Table As RenderTable, Text As String, Style As PrintStyleEnum, Space As Double, HeaderRows As Integer
+            Public Image As String, AlignRight As Boolean
         End Class
 
-        ''' <summary>A drawing order: a text with its top-left corner at X, Y, or a line (Text Nothing).</summary>
+        ''' <summary>A drawing order: a text with its top-left corner at X, Y, an image file (Image, Width x Size), or a line.</summary>
         Private Class Op
-            Public Text As String, Size As Double, Bold As Boolean
+            Public Text As String, Size As Double, Bold As Boolean, Image As String
             Public X As Double, Y As Double, X2 As Double, Y2 As Double, Width As Double   ' Width: a text's measured width, a line's thickness
         End Class
 
@@ -106,6 +107,11 @@ Namespace slCommun
         ''' <summary>Vertical space of n small steps (4 points each).</summary>
         Public Sub NewLine(n As Integer)
             _blocks.Add(New Block With {.Space = n * 4})
+        End Sub
+
+        ''' <summary>An image file (the logo), 50 points high, at the left or the right of the page.</summary>
+        Public Sub AddImage(file As String, alignRight As Boolean)
+            _blocks.Add(New Block With {.Image = file, .AlignRight = alignRight})
         End Sub
 
         Public Sub AddText(text As String, Optional style As PrintStyleEnum = PrintStyleEnum.rsNormal)
@@ -179,6 +185,10 @@ Namespace slCommun
                 dlg.UseAntiAlias = True
                 dlg.StartPosition = FormStartPosition.Manual
                 dlg.Bounds = Screen.PrimaryScreen.WorkingArea
+                ' Mono's preview window leaves its print button (tag 0 of its tool bar) without action: it prints here
+                For Each bar In dlg.Controls.OfType(Of ToolBar)()
+                    AddHandler bar.ButtonClick, Sub(s, e) If Equals(e.Button.Tag, 0) Then Print()
+                Next
                 dlg.ShowDialog(owner)
             End Using
         End Sub
@@ -204,7 +214,11 @@ Namespace slCommun
                     page.Height = XUnit.FromPoint(_ph)
                     Using gfx As XGraphics = XGraphics.FromPdfPage(page)
                         For Each o In ops
-                            If o.Text IsNot Nothing Then
+                            If o.Image IsNot Nothing Then
+                                Using img As XImage = XImage.FromFile(o.Image)
+                                    gfx.DrawImage(img, o.X, o.Y, o.Width, o.Size)
+                                End Using
+                            ElseIf o.Text IsNot Nothing Then
                                 gfx.DrawString(o.Text, GetXFont(o.Size, o.Bold), XBrushes.Black, o.X, o.Y, XStringFormats.TopLeft)
                             Else
                                 gfx.DrawLine(New XPen(XColors.Black, o.Width), o.X, o.Y, o.X2, o.Y2)
@@ -241,7 +255,11 @@ Namespace slCommun
             g.TranslateTransform(-ps.HardMarginX * 0.72F, -ps.HardMarginY * 0.72F)
             Dim fonts As New Dictionary(Of String, Font)
             For Each o In ops
-                If o.Text IsNot Nothing Then
+                If o.Image IsNot Nothing Then
+                    Using img As Image = Image.FromFile(o.Image)
+                        g.DrawImage(img, CSng(o.X), CSng(o.Y), CSng(o.Width), CSng(o.Size))
+                    End Using
+                ElseIf o.Text IsNot Nothing Then
                     Dim key As String = o.Size & "|" & o.Bold
                     If Not fonts.ContainsKey(key) Then fonts(key) = New Font(FontName, CSng(o.Size), If(o.Bold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Point)
                     ' the text is scaled to the width measured at layout, so that it fits as in the PDF
@@ -320,6 +338,13 @@ Namespace slCommun
                 PlaceTable(b, Measure(b.Table))
             ElseIf b.Text IsNot Nothing Then
                 PlaceText(b.Text, b.Style)
+            ElseIf b.Image IsNot Nothing Then
+                Dim h As Double = 50, w As Double
+                Using img As Image = Image.FromFile(b.Image)
+                    w = h * img.Width / img.Height
+                End Using
+                Page.Add(New Op With {.Image = b.Image, .X = If(b.AlignRight, Margin + _width - w, Margin), .Y = _y, .Width = w, .Size = h})
+                _y += h + 6
             Else
                 _y += b.Space
                 If _y > _bottomY Then NewPage()

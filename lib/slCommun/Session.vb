@@ -183,7 +183,9 @@ Namespace slCommun
         ''' selected in gMagSelector), user login (its rights), French culture, VAT rates, transport prices.
         ''' </summary>
         Public Shared Sub Start(cxString As String, idDepot As Integer, login As String)
-            Dim fr As CultureInfo = CultureInfo.GetCultureInfo("fr-FR")
+            ' Mono's fr-FR data gives U+066A as percent sign: the French "%" is set here
+            Dim fr As CultureInfo = CType(CultureInfo.GetCultureInfo("fr-FR").Clone(), CultureInfo)
+            fr.NumberFormat.PercentSymbol = "%"
             CultureInfo.DefaultThreadCurrentCulture = fr
             CultureInfo.DefaultThreadCurrentUICulture = fr
             Threading.Thread.CurrentThread.CurrentCulture = fr
