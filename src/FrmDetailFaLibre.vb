@@ -78,7 +78,7 @@ Public Class FrmDetailFaLibre
         If Not IsDBNull(dr("modeRegl")) AndAlso CStr(dr("modeRegl")) <> "Aucun" Then
             _infoRegl = "Règlement en " & CStr(dr("modeRegl")) & vbCrLf
         End If
-        Dim ech As DataTable = ReadTable("SELECT dateEch, montant FROM EchFact WHERE idFact = @id ORDER BY dateEch")
+        Dim ech As DataTable = ReadTable("SELECT dateEch, montant FROM EchFact WHERE idFact = @id ORDER BY dateEch", "@id", IdBon)
         If ech.Rows.Count <> 0 Then
             _infoRegl &= "Echéance(s): "
             For Each r As DataRow In ech.Rows
@@ -115,7 +115,7 @@ Public Class FrmDetailFaLibre
     End Sub
 
     Protected Overrides Function FillGrid() As Integer
-        Dim t As DataTable = ReadTable("SELECT designation, qte, prixUnitaire, numTVA, montantHT FROM DetailFactureLibre WHERE idFact = @id ORDER BY id")
+        Dim t As DataTable = ReadTable("SELECT designation, qte, prixUnitaire, numTVA, montantHT FROM DetailFactureLibre WHERE idFact = @id ORDER BY id", "@id", IdBon)
         For Each r As DataRow In t.Rows
             Dim gr As Row = fgResult.Rows.Add()
             gr(colDef.designation) = r("designation")
@@ -125,16 +125,6 @@ Public Class FrmDetailFaLibre
             gr(colDef.montantHT) = CDbl(r("montantHT"))
         Next
         Return t.Rows.Count
-    End Function
-
-    ''' <summary>Rows of a query on this invoice (@id = IdBon).</summary>
-    Private Function ReadTable(sql As String) As DataTable
-        Dim t As New DataTable()
-        Using cx As New SqlClient.SqlConnection(slConnect.gDBConfigMgr.cxString), da As New SqlClient.SqlDataAdapter(sql, cx)
-            da.SelectCommand.Parameters.AddWithValue("@id", IdBon)
-            da.Fill(t)
-        End Using
-        Return t
     End Function
 #End Region
 

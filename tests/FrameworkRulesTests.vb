@@ -15,8 +15,8 @@ Public Class FrameworkRulesTests
         gTxMgr.StartTransaction()
         Assert.Equal(1, Utils.CalculateNumBon(TypeNumerotationBon.Facture, issuer))
         Assert.Equal(2, Utils.CalculateNumBon(TypeNumerotationBon.Facture, issuer))
-        ' the check FrmDetailFa makes on a new number reads inside the same transaction
-        Assert.Equal(2, SqlUtils.GetIntegerFromBase(String.Format("SELECT numero FROM NumBons WHERE type = {0} AND idSrc = {1}", CInt(TypeNumerotationBon.Facture), issuer)))
+        ' the framework's reads (as the check FrmDetailFa makes on a new number) run inside the same transaction
+        Assert.Equal(2, CInt(ReadTable("SELECT numero FROM NumBons WHERE type = @t AND idSrc = @s", "@t", CInt(TypeNumerotationBon.Facture), "@s", issuer).Rows(0)(0)))
         gTxMgr.RollbackTransaction()
         gTxMgr.RollbackTransaction() ' none open: nothing happens
         Assert.Equal(1, Utils.CalculateNumBon(TypeNumerotationBon.Facture, issuer))
@@ -37,9 +37,9 @@ Public Class FrameworkRulesTests
         gClientSelector.Reload()
         gClientSelector.SelectElems(a)
         Try
-            Dim sql = String.Format("SELECT COUNT(*) FROM FactureAvoir WHERE idFourn IN ({0}, {1}) AND ({2}) AND ({3})",
-                                    a, b, range.SearchInterval("dateFact"), gClientSelector.BuildElemFilter("idFourn"))
-            Assert.Equal(2, CInt(Exec(sql)))
+            Dim sql = String.Format("SELECT COUNT(*) FROM FactureAvoir WHERE idFourn IN (@p0, @p1) AND ({0}) AND ({1})",
+                                    range.SearchInterval("dateFact"), gClientSelector.BuildElemFilter("idFourn"))
+            Assert.Equal(2, CInt(Exec(sql, a, b)))
         Finally
             gClientSelector.SelectAll()
         End Try

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.7): transport zones
+' Framework part written from its callers in src/: transport zones
 ' (ZoneTransport) and prices by zone and weight (procedure GetPrixTransport of db/).
 Imports System.Data.SqlClient
 Imports Syvoza.slConnect

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.3, §3): the enums with the
+' Framework part written from its callers in src/: the enums with the
 ' values stored in db/ (its header lists them), the session's options and rights, per-dialog options.
 Imports System.Configuration
 Imports System.IO
@@ -201,17 +201,9 @@ Namespace slBase
 
     ''' <summary>Imported by the invoice total forms; text helpers.</summary>
     Public Class StringTools
-        ''' <summary>s, or "" when Nothing/DBNull.</summary>
-        Public Shared Function NotNull(s As Object) As String
-            Return If(s Is Nothing OrElse IsDBNull(s), "", CStr(s))
-        End Function
     End Class
 
     ''' <summary>Imported by the invoice total forms; amount helpers.</summary>
     Public Class StringFinanceTools
-        ''' <summary>An amount as text with two decimals and the currency (culture of the session).</summary>
-        Public Shared Function FormatMoney(v As Double) As String
-            Return v.ToString("c")
-        End Function
     End Class
 End Namespace

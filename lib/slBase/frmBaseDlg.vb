@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1, §2.3): the base of
+' Framework part written from its callers in src/: the base of
 ' every dialog. Its options are read on load and written on close (the forms override LoadDialogOptions /
 ' SaveDialogOptions and store their check boxes and texts through gDialogOptMgr); the keyboard goes to the
 ' form first (F3 / F8 shortcuts); SetIcon takes a resource icon or image.

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1, §2.5): the grid base of
+' Framework part written from its callers in src/: the grid base of
 ' the search and detail dialogs. It lays out szDialog (result group with fgResult, Imprimer, Fermer) above the status
 ' bar, builds fgResult from ColList, runs a search (ProcessStartSearch: FillGrid, PostFillGrid, total row, ComputeTotal)
 ' and the print pipeline (CGridPrinter: preview / print, PDF, mail).

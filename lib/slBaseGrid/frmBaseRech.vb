@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1, §2.5): the search base
+' Framework part written from its callers in src/: the search base
 ' (selector, Rechercher button, "no result" label, check column) and the 12-month due-date grid per store.
 Imports System.Reflection
 Imports C1.Win.C1FlexGrid

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1 and §2.6): base of the
+' Framework part written from its callers in src/: base of the
 ' order detail dialogs (a Commande row in DSBon, its lines in DSDetailBC).
 Imports Syvoza.slBase
 Imports Syvoza.slCommun

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1 and §2.6): base of the
+' Framework part written from its callers in src/: base of the
 ' detail dialogs of one document (invoice, delivery note, order) read from the data set DSBon.
 Imports Syvoza.slBase
 Imports Syvoza.slBaseGrid.defs

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §1.1, §2.6): the invoice and
+' Framework part written from its callers in src/: the invoice and
 ' note search base. Filters (date range on the view's dateRech column, supplier, store), balance of the found rows,
 ' deletion of the ticked invoices (DeleteFacture, then WriteDeleteLog) for users holding RequiredAccess, and the
 ' detail form opened by a double-click.

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.4): grid column descriptions,
+' Framework part written from its callers in src/: grid column descriptions,
 ' the date-range control and the store/client selector control.
 Imports System.Globalization
 

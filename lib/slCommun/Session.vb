@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.4): the session's globals
+' Framework part written from its callers in src/: the session's globals
 ' (store and client selections, depot, VAT rates), the client's invoice defaults, and the session start that the host
 ' program calls once.
 Imports System.Data.SqlClient
@@ -15,7 +15,7 @@ Namespace slCommun
         Public gTVAMgr As New cTVAMgr()
 
         ''' <summary>Rows of a query with parameters ("@name", value pairs), read on gTxMgr's transaction when open.</summary>
-        Friend Function ReadTable(sql As String, ParamArray nameValuePairs() As Object) As DataTable
+        Public Function ReadTable(sql As String, ParamArray nameValuePairs() As Object) As DataTable
             Dim own As Boolean
             Using cmd As SqlCommand = gTxMgr.GetCommand(sql, own)
                 Try
@@ -132,11 +132,6 @@ Namespace slCommun
             Return _amounts.ToList()
         End Function
 
-        ''' <summary>Rate of slot pos (1..5) as a fraction.</summary>
-        Public Function GetRate(pos As Integer) As Double
-            Return _rates(pos - 1)
-        End Function
-
         ''' <summary>The base rate (slot 1) as a fraction: 0.2 for 20 %.</summary>
         Public Function GetBaseTVA() As Double
             Return _rates(0)
@@ -176,7 +171,6 @@ Namespace slCommun
     ''' <summary>The session of the host program, started once before any dialog opens.</summary>
     Public Class Session
         Public Shared ReadOnly Property IdUser As Integer
-        Public Shared ReadOnly Property UserLogin As String
 
         ''' <summary>
         ''' Opens the session: connection string (Nothing = the host's setting), own depot/store idDepot (also the store
@@ -196,7 +190,6 @@ Namespace slCommun
             Dim u As DataTable = ReadTable("SELECT id FROM Utilisateur WHERE login = @l", "@l", login)
             If u.Rows.Count = 0 Then Throw New slTools.cTools.SyvozaException("Utilisateur inconnu : " & login)
             _IdUser = CInt(u.Rows(0)("id"))
-            _UserLogin = login
             gAdminOptMgr.Rights.Clear()
             For Each r As DataRow In ReadTable("SELECT droit FROM UtilisateurDroit WHERE idUser = @u", "@u", IdUser).Rows
                 gAdminOptMgr.Rights.Add(CStr(r("droit")))

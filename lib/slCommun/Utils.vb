@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.4): conversions, rights,
+' Framework part written from its callers in src/: conversions, rights,
 ' numbering and the operation log (procedures NextNumBon and AddLogOperation of db/), simple SQL helpers.
 Imports Syvoza.slBase
 Imports Syvoza.slConnect

@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.2): the connection settings,
+' Framework part written from its callers in src/: the connection settings,
 ' the shared transaction, stored procedures (cProcExec) and the client statistics of db/'s procedures.
 Imports System.Configuration
 Imports System.Data.SqlClient
@@ -10,8 +10,8 @@ Namespace slConnect
     End Module
 
     ''' <summary>
-    ''' Database settings of the host program: connection string "Detail" of its .config (connectionStrings, else
-    ''' appSettings), else the default of this machine; IsDorsatec from appSettings "IsDorsatec" (default False).
+    ''' Database settings of the host program: connection string "Detail" of its .config (connectionStrings), else
+    ''' the default of this machine; IsDorsatec from appSettings "IsDorsatec" (default False).
     ''' </summary>
     Public Class cDBConfigMgr
         Public Const DefaultCxString As String = "Data Source=127.0.0.1,14330;Initial Catalog=Detail;User ID=detail;Password=detail;Pooling=False"
@@ -21,7 +21,7 @@ Namespace slConnect
             Get
                 If String.IsNullOrEmpty(_cx) Then
                     Dim cs As ConnectionStringSettings = ConfigurationManager.ConnectionStrings("Detail")
-                    _cx = If(cs IsNot Nothing, cs.ConnectionString, ConfigurationManager.AppSettings("Detail"))
+                    If cs IsNot Nothing Then _cx = cs.ConnectionString
                     If String.IsNullOrEmpty(_cx) Then _cx = DefaultCxString
                 End If
                 Return _cx

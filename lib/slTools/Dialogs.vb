@@ -1,4 +1,4 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.1): small dialogs built in
+' Framework part written from its callers in src/: small dialogs built in
 ' code (input prompt, error report, mail text, progress status, date entry).
 Namespace slTools
     ''' <summary>Base of the small dialogs: OK / Annuler buttons at the bottom right.</summary>

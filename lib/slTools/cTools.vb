@@ -1,6 +1,5 @@
-' Framework part written from its callers in src/ (see /work/shared/gaps/framework.md §2.1): input prompts, date and
+' Framework part written from its callers in src/: input prompts, date and
 ' text helpers, message boxes, list items, mail sending.
-Imports System.Configuration
 Imports System.Net.Mail
 Imports System.Text.RegularExpressions
 
@@ -140,16 +139,11 @@ Namespace slTools
     ''' (defaults 127.0.0.1, 2525, factures@localhost).
     ''' </summary>
     Public Class cMailSend
-        Private Shared Function Setting(key As String, def As String) As String
-            Dim s As String = ConfigurationManager.AppSettings(key)
-            Return If(String.IsNullOrEmpty(s), def, s)
-        End Function
-
         ''' <summary>Sends one HTML mail (attachments: file paths, or Nothing; cc: copies, "" = none); Nothing when sent.</summary>
         Public Shared Function SendMail(toAddr As String, subject As String, body As String, attachments As IEnumerable(Of String), cc As String, isHtml As Boolean) As Exception
             Try
-                Using m As New MailMessage(Setting("MailFrom", "factures@localhost"), toAddr, subject, body),
-                      c As New SmtpClient(Setting("SmtpHost", "127.0.0.1"), CInt(Setting("SmtpPort", "2525")))
+                Using m As New MailMessage(slBase.AppSetting("MailFrom", "factures@localhost"), toAddr, subject, body),
+                      c As New SmtpClient(slBase.AppSetting("SmtpHost", "127.0.0.1"), CInt(slBase.AppSetting("SmtpPort", "2525")))
                     m.IsBodyHtml = isHtml
                     m.BodyEncoding = Text.Encoding.UTF8
                     m.SubjectEncoding = Text.Encoding.UTF8
