@@ -6,6 +6,7 @@
 ' Use (the grid base's print pipeline), in this order:
 '   cp = New CGridPrinter(printOptions)       ' docTitle = document/PDF title, orientation, NbrPrint
 '   cp.SetTitle(GetTextReportHeader())        ' "" = no title
+'   cp.AddImage(logo, right)                  ' the logo, when IncludeLogoInHeader and LogoPosition is not Absent
 '   PrintHeader()                             ' the forms add tables: cp.PrepareAdressHeader ... cp.AddElement(t)
 '   cp.AddElement(headerTable)                ' a table built by the base (PrepareHeaderTable), if any
 '   cp.AddGrid(fgResult, CGridPrinter.PrintGridPosition.CurrentPrint)   ' unless skipGridPrint
