@@ -97,9 +97,8 @@ Public Class ClientSearchTests
         Assert.Equal(3, CInt(Exec("SELECT COUNT(*) FROM Reglement WHERE idClient = @p0", client)))
         Assert.Equal("0|2", CStr(Exec("SELECT GROUP_CONCAT(etat ORDER BY id SEPARATOR '|') FROM FactureAvoir WHERE id IN (@p0, @p1)", f1, f2)))
         Assert.Equal(2, CInt(Exec("SELECT SUM(nbrRelances) FROM FactureAvoir WHERE id IN (@p0, @p1)", f1, f2)))
-        Dim last = IO.Directory.GetFiles("/tmp/detail-mail").OrderBy(Function(x) IO.File.GetLastWriteTime(x)).Last()
         Assert.True(IO.Directory.GetFiles("/tmp/detail-mail").Length > mails)
-        Assert.Contains("relance@test.local", IO.File.ReadAllText(last))
+        Assert.Contains("relance@test.local", LastMail())
     End Sub
 
     <Fact>
@@ -143,7 +142,7 @@ Public Class ClientSearchTests
         Assert.Contains("97032", text)
         Assert.Equal(3, text.Split(ChrW(12)).Count(Function(p) p.Trim().Length > 0))
         ' one mail to the client's address with both invoices attached
-        Dim eml = IO.File.ReadAllText(IO.Directory.GetFiles("/tmp/detail-mail").OrderBy(Function(x) IO.File.GetLastWriteTime(x)).Last())
+        Dim eml = LastMail()
         Assert.Equal(mails + 1, IO.Directory.GetFiles("/tmp/detail-mail").Length)
         Assert.Contains("relance@test.local", eml)
         Assert.Contains("Subject: Factures 9703", eml)

@@ -197,10 +197,10 @@ Public Class InvoiceDetailTests
             f.ShowDialog(fact)
             Check()
         End Using
-        Dim last = IO.Directory.GetFiles("/tmp/detail-mail").OrderBy(Function(x) IO.File.GetLastWriteTime(x)).Last()
         Assert.Equal(mails + 1, IO.Directory.GetFiles("/tmp/detail-mail").Length)
-        Assert.Contains("client9605@test.local", IO.File.ReadAllText(last))
-        Assert.Contains("application/pdf", IO.File.ReadAllText(last))
+        Dim eml = LastMail()
+        Assert.Contains("client9605@test.local", eml)
+        Assert.Contains("application/pdf", eml)
     End Sub
 
     <Fact>
