@@ -1,9 +1,11 @@
 Partial Class FrmDetailFaLibre
 
     ' Laid out here in code: the form has no .resx. The base lays out the info group, the lines
-    ' (gbResult) and the buttons; the totals and the payment text go under the lines.
+    ' (gbResult) and the buttons; the totals and the payment text go under the lines. As wide as
+    ' FrmDetailFa, so that the totals footer shows whole.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.ClientSize = New System.Drawing.Size(900, 538)
         Me.UcBF = New Syvoza.Detail.dtBons2.ucBasFacture
         Me.lblRegl = New System.Windows.Forms.Label
         Me.szDialog.SuspendLayout()

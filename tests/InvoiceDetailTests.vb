@@ -28,7 +28,15 @@ Public Class InvoiceDetailTests
         Dim client As Integer
         Dim fact = NewClientInvoice("9601", client)
         NewPayment(client, 60D, fact, 60D)
-        Exec("UPDATE FactureAvoir SET etat = 1, modeRegl = 2 WHERE id = @p0", fact)
+        Exec("UPDATE FactureAvoir SET etat = 1, modeRegl = 2, dateFact = @p1 WHERE id = @p0", fact, Date.Today.AddDays(-40))
+        ' Fermer on the unchanged invoice (dated before today) asks nothing
+        Messages.Clear()
+        Using f As New FrmDetailFa()
+            OnShown(Of FrmDetailFa)(Sub(d) Click(d, "btClose"))
+            f.ShowDialog(fact)
+            Check()
+        End Using
+        Assert.Empty(Messages)
         Using f As New FrmDetailFa()
             OnShown(Of FrmDetailFa)(Sub(d)
                                         ' the stored state (en portefeuille) and payment mode (Chèque) are shown

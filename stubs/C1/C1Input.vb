@@ -146,11 +146,13 @@ Namespace C1.Win.C1Input
         End Sub
     End Class
 
-    ''' <summary>A text box holding a typed Value: shown with CustomFormat, edited as plain text, committed on validation or Enter.</summary>
+    ''' <summary>A text box holding a typed Value: shown with CustomFormat, edited as plain text, committed on validation or Enter once the user changed it.</summary>
     Public Class C1TextBox
         Inherits TextBox
         Implements ISupportInitialize
         Private _value As Object = DBNull.Value, _busy As Boolean, _format As String
+        ''' <summary>The user changed the text since the box last showed its value: only then is the text committed.</summary>
+        Private _typed As Boolean
         Public Event ValueChanged As EventHandler
 
         Public Property DataType As Type = GetType(String)
@@ -189,9 +191,11 @@ Namespace C1.Win.C1Input
         End Sub
 
         Private Sub ShowValue()
-            _busy = True
-            MyBase.Text = If(Focused AndAlso Not [ReadOnly], EditText(), Display(_value, DisplayFormat))
-            _busy = False
+            ShowText(If(Focused AndAlso Not [ReadOnly], EditText(), Display(_value, DisplayFormat)))
+        End Sub
+        Private Sub ShowText(t As String)
+            _busy = True : MyBase.Text = t : _busy = False
+            _typed = False
         End Sub
         Protected Overridable ReadOnly Property DisplayFormat As String
             Get
@@ -208,8 +212,9 @@ Namespace C1.Win.C1Input
             WriteBack(Me, _value)
         End Sub
 
-        ''' <summary>Parses the text; False (value unchanged) when it does not convert or lies outside PostValidation.Intervals.</summary>
+        ''' <summary>Parses the text the user changed; False (value unchanged) when it does not convert or lies outside PostValidation.Intervals.</summary>
         Private Function Commit() As Boolean
+            If Not _typed Then Return True
             Dim nv As Object = Nothing
             If Not TryCoerce(Text, DataType, nv) Then Return False
             If nv Is DBNull.Value AndAlso Not EmptyAsNull Then nv = If(IsNumericType(DataType), Convert.ChangeType(0, DataType), _value)
@@ -220,7 +225,10 @@ Namespace C1.Win.C1Input
         End Function
 
         Protected Overrides Sub OnTextChanged(e As EventArgs)
-            If Not _busy AndAlso Not Focused Then Commit()
+            If Not _busy Then
+                _typed = True
+                If Not Focused Then Commit()
+            End If
             MyBase.OnTextChanged(e)
         End Sub
         Protected Overrides Sub OnEnter(e As EventArgs)
@@ -228,7 +236,7 @@ Namespace C1.Win.C1Input
             If Not [ReadOnly] Then ShowEditText()
         End Sub
         Private Sub ShowEditText()
-            _busy = True : MyBase.Text = EditText() : _busy = False
+            ShowText(EditText())
             SelectAll()
         End Sub
         Protected Overrides Sub OnValidating(e As CancelEventArgs)
@@ -239,7 +247,7 @@ Namespace C1.Win.C1Input
         End Sub
         Protected Overrides Sub OnValidated(e As EventArgs)
             MyBase.OnValidated(e)
-            _busy = True : MyBase.Text = Display(_value, DisplayFormat) : _busy = False
+            ShowText(Display(_value, DisplayFormat))
         End Sub
         Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
             If e.KeyCode = Keys.Enter AndAlso Not [ReadOnly] Then

@@ -203,14 +203,17 @@ Namespace C1.Win.C1List
             _lv.BeginUpdate()
             _lv.Items.Clear() : _lv.Columns.Clear()
             Dim n = Math.Max(_captions.Count, If(_items.Count = 0, 0, _items.Max(Function(x) x.Length)))
-            Dim d = Splits(0).DisplayColumns._d, last = -1
+            Dim d = Splits(0).DisplayColumns._d, last = -1, shown = 0
             For c = 0 To n - 1
                 Dim vis = Not d.ContainsKey(c) OrElse d(c).Visible
-                If vis Then last = c
+                If vis Then last = c : shown += 1
                 _lv.Columns.Add(If(c < _captions.Count, _captions(c), ""), If(vis, ColumnWidth, 0))
             Next
-            If ExtendRightColumn AndAlso last >= 0 Then _lv.Columns(last).Width = -2
-            _lv.HeaderStyle = If(_captions.Count > 0, ColumnHeaderStyle.Nonclickable, ColumnHeaderStyle.None)
+            ' the last shown column fills the room the others leave, never narrower than ColumnWidth (the list scrolls sideways)
+            If ExtendRightColumn AndAlso last >= 0 Then _lv.Columns(last).Width = Math.Max(ColumnWidth, _lv.ClientSize.Width - (shown - 1) * ColumnWidth)
+            ' Mono's ListView scrolls sideways only under its header: shown too when the columns are wider than the list
+            Dim wide = _lv.Columns.Cast(Of ColumnHeader)().Sum(Function(x) x.Width) > _lv.ClientSize.Width
+            _lv.HeaderStyle = If(_captions.Count > 0 OrElse wide, ColumnHeaderStyle.Nonclickable, ColumnHeaderStyle.None)
             For Each cells In _items
                 _lv.Items.Add(New ListViewItem(cells))
             Next
