@@ -394,7 +394,7 @@ Public Class FrmDetailFa
                         dvBon(0)("ech") = True
                         SetEchGridVisibility()
                     Catch ex As Exception
-
+                        SyvozaMessage.Show(ex.Message, "L'échéance de la facture n'a pas été créée", "Saisie facture")
                     End Try
                 End If
 
@@ -896,8 +896,8 @@ Public Class FrmDetailFa
             If .Cols.Item(ColDefBonDetail.NumBL).Visible Then
                 .Tree.Column = ColDefBonDetail.NumBL
 
-                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, 0, ColDefBonDetail.Quantite, "Total bon N°{0} du ")
-                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, 0, ColDefBonDetail.Total, "Total bon N°{0} du ")
+                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, ColDefBonDetail.NumBL, ColDefBonDetail.Quantite, "Total bon N°{0} du ")
+                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, ColDefBonDetail.NumBL, ColDefBonDetail.Total, "Total bon N°{0} du ")
 
                 Dim c As Integer
                 ''Merger tout les noeuds
@@ -1527,7 +1527,7 @@ Public Class FrmDetailFa
 
     Protected Overrides Sub PrepareGridForPrint()
         If skipGridPrint Then
-            'sauvegarder l'état des colonnes affiché, pour le retablir en fin d'impression.
+            'masquer les fournisseurs le temps de l'impression; EndProcessPrintGrid rétablit l'état du mode.
             fgCumulModel.Cols.Item(ColDefModel.Fourn).Visible = False
             fgDetail.Cols.Item(ColDefBonDetail.NomFourn).Visible = False
 
@@ -1540,9 +1540,9 @@ Public Class FrmDetailFa
 
     Protected Overrides Sub EndProcessPrintGrid()
         If skipGridPrint Then
-            'retablir l'état des colonnes affiché.
-            fgCumulModel.Cols.Item(ColDefModel.Fourn).Visible = True
-            fgDetail.Cols.Item(ColDefBonDetail.NomFourn).Visible = True
+            'retablir l'état des colonnes affiché (masquées en mode commercial).
+            fgCumulModel.Cols.Item(ColDefModel.Fourn).Visible = modeDeBon <> ModeBon.Commercial
+            fgDetail.Cols.Item(ColDefBonDetail.NomFourn).Visible = modeDeBon <> ModeBon.Commercial
 
         End If
 

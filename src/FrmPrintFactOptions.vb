@@ -87,13 +87,11 @@ Public Class FrmPrintFactOptions
     ''' reference skips the panel hiding.
     ''' </summary>
     Public Shadows Function ShowDialog(ByVal showDetail As Boolean) As DialogResult
-        If Not showDetail Then
-            pnlFactDet.Visible = False
-            ' Hiding the panel does not shrink the form, so its height is taken off by hand. The
-            ' panel height stays the same, so each call with False on one instance takes it off
-            ' again.
-            Height = Height - pnlFactDet.Height
-        End If
+        ' Hiding the panel does not shrink the form, so its height is taken off by hand, from the
+        ' height of the first call, so that each call on one instance gives the same form.
+        Static fullHeight As Integer = Height
+        pnlFactDet.Visible = showDetail
+        Height = If(showDetail, fullHeight, fullHeight - pnlFactDet.Height)
         Return MyBase.ShowDialog()
     End Function
 

@@ -105,6 +105,7 @@ End Sub
 
 Private Sub ChangeMarge()
     Dim newMarge As Double = Me.tbMarge.Value
+    Dim oldMarge As Double = newMarge
     ' Nothing is written when the prompt is cancelled or the margin is unchanged, so the database
     ' is only touched on a real change.
     If cTools.EnterDoubleNumber(My.Resources.TxtEntrezLaNouvelleMarge, newMarge) AndAlso newMarge <> CDbl(Me.tbMarge.Value) Then
@@ -121,6 +122,9 @@ Private Sub ChangeMarge()
                 dc.SubmitChanges()
             End Using
         Catch ex As Exception
+            ' The margin was not saved: the form shows the stored one again.
+            Me.tbMarge.Value = oldMarge
+            Me.coefRemiseMarge = oldMarge * (1 - CDbl(Me.tbRemise.Value) / 100)
             gTxMgr.RollbackTransaction()
             Throw New cTools.SyvozaException(My.Resources.ErrorErreurDeMiseAJourDuBonDeCommande, ex)
         End Try

@@ -328,10 +328,10 @@ Partial Public Class frmDetailBLClient
     Private Sub RefreshTransporteur()
         Using frm As New frmSelectZone
             If frm.ShowDialog(idZoneTransport) = Windows.Forms.DialogResult.OK Then
-                ' Nullable.Equals treats two nulls as equal, so a missing client zone compares
-                ' without error. Only a zone that differs from the client's default is written to
-                ' the note.
-                If Not Nullable.Equals(frm.SelectedZone, idZoneTransportClient) Then 'le transporteur du client peut être null
+                ' Nullable.Equals treats two nulls as equal, so a missing zone compares without
+                ' error. Only a zone that differs from the one in use (the note's, else the
+                ' client's default) is written to the note.
+                If Not Nullable.Equals(frm.SelectedZone, idZoneTransport) Then 'le transporteur du client peut être null
                     idZoneTransport = frm.SelectedZone
                     Using dcb As New dcBonsDataContext(gDBConfigMgr.cxString)
                         dcb.LivraisonRetours.First(Function(f) f.id = IdBon).idZoneTransport = idZoneTransport

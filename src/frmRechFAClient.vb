@@ -456,8 +456,9 @@ Public Class frmRechFAClient
     End Sub
 
     ''' <summary>
-    ''' Each row is rendered to StartupPath\Data\{client}_{number}.pdf. Files are grouped by
-    ''' address, so each address gets one mail with all its attachments.
+    ''' Each row is rendered to StartupPath\Data\{client}_{number}.pdf, the characters that a file
+    ''' name cannot hold in {client} made "_". Files are grouped by address, so each address gets
+    ''' one mail with all its attachments.
     ''' </summary>
     Private Sub SendMailSelection()
         Dim ls As New Dictionary(Of String, List(Of String))
@@ -466,7 +467,7 @@ Public Class frmRechFAClient
             Dim psMailFileName As String
             psMailFileName = String.Format("{0}\Data\{1}_{2}.pdf",
                                            Application.StartupPath,
-                                           bon.Item(colDef.nomClient),
+                                           String.Join("_", CStr(bon.Item(colDef.nomClient)).Split(IO.Path.GetInvalidFileNameChars().Concat("\").ToArray())),
                                            bon.Item(colDef.numero))
 
             Dim destinataire As String = bon.Item(colDef.mailClient).ToString()
@@ -697,8 +698,8 @@ Public Class frmRechFAClient
 
 #Region "ExportToPdf"
     ''' <summary>
-    ''' Renders each checked row to a temporary PDF, merges them in grid order, then deletes the
-    ''' temporary files in Finally. This also happens on cancel, since Exit Sub inside Try still
+    ''' Renders each checked invoice once to a temporary PDF, merges them in grid order, then
+    ''' deletes the temporary files in Finally. This also happens on cancel, since Exit Sub inside Try still
     ''' runs Finally.
     ''' </summary>
     Private Sub ExportSelectionToPdf()
@@ -718,9 +719,14 @@ Public Class frmRechFAClient
         Dim idx As Integer = 0
         Dim outputFile As String
         Dim myStatusFrm As New frmStatus
+        Dim exportedIds As New List(Of Integer)
         Try
             For R As Integer = firstDataRow To lastDataRow
                 If CBool(fgResult(R, colDef.sel)) Then
+                    ' The same invoice can appear on several due date rows; only the first checked
+                    ' row is exported.
+                    If exportedIds.Contains(CInt(fgResult(R, colDef.id))) Then Continue For
+                    exportedIds.Add(CInt(fgResult(R, colDef.id)))
                     idx += 1
 
                     If CBool(fgResult(R, colDef.libre)) Then
@@ -749,8 +755,8 @@ Public Class frmRechFAClient
                         idRow = idx.ToString
                     End If
 
-                    ' Two selected rows with the same number make Add throw, which is rethrown as
-                    ' a SyvozaException.
+                    ' Two selected invoices with the same number make Add throw, which is rethrown
+                    ' as a SyvozaException.
                     tmpFileList.Add(idRow, outputFile)
                 End If
             Next
@@ -761,7 +767,7 @@ Public Class frmRechFAClient
             myStatusFrm.Hide()
             Throw New cTools.SyvozaException("Erreur lors de la génération du pdf", ex)
         Finally
-            myStatusFrm.Hide()
+            myStatusFrm.Dispose()
             For Each file As String In tmpFileList.Values
                 If IO.File.Exists(file) Then
                     IO.File.Delete(file)

@@ -152,4 +152,22 @@ Public Class ClientSearchTests
         ' all printed on the printer
         Assert.Equal(printed + 3, PrintedFiles(printed + 3))
     End Sub
+
+    <Fact>
+    Public Sub AnInvoiceOfTwoDueDatesIsExportedOnce()
+        Dim f1, f2 As Integer
+        Dim client = NewClientWithInvoices("9706", f1, f2)
+        Exec("INSERT INTO EchFact (idFact, dateEch, montant) VALUES (@p0, @p1, 0)", f1, Date.Today)
+        Dim merged = IO.Path.Combine(IO.Path.GetTempPath(), "selection9706.pdf")
+        IO.File.Delete(merged)
+        Search(client, Sub(d, g)
+                           TickAll(g)
+                           OnShown(Of Form)(Sub(s)
+                                                s.Controls.OfType(Of ComboBox)().First(Function(c) c.Text = "").Text = merged
+                                                Click(s, "Save")
+                                            End Sub, "DialogForm")
+                           Choose(d, "Exporter")
+                       End Sub)
+        Assert.Equal(2, PdfText(merged).Split(ChrW(12)).Count(Function(p) p.Trim().Length > 0))
+    End Sub
 End Class

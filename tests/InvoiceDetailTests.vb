@@ -47,6 +47,14 @@ Public Class InvoiceDetailTests
                                         Assert.Equal("Total H.T.", CStr(m(m.Rows.Count - 1, 1)))
                                         Assert.Equal(200.0, CDbl(m(m.Rows.Count - 1, 9)), 2)
                                         Assert.Contains((180).ToString("c"), Find(Of Label)(d, "lblSoldeRegl").Text)
+                                        ' printed with its articles: a subtotal per note, under the note's number
+                                        OnShown(Of FrmPrintFactOptions)(Sub(o)
+                                                                            Find(Of RadioButton)(o, "rbListArt").Checked = True
+                                                                            Click(o, "btOK")
+                                                                        End Sub)
+                                        OnShown(Of PrintPreviewDialog)(Sub(p) p.Close())
+                                        Click(d, "btPrint")
+                                        Assert.Contains(Column(Find(Of C1FlexGrid)(d, "fgDetail"), 1), Function(c) c IsNot Nothing AndAlso c.StartsWith("Total bon N°96011 du"))
                                         Find(Of ComboBox)(d, "cbEtat").SelectedValue = 2
                                         Click(d, "btOK")
                                     End Sub)

@@ -19,6 +19,7 @@ Public Class NoteOrderTests
     <Fact>
     Public Sub NoteDiscountRewritesItsStatisticsAndTheZoneSetsTheTransport()
         Dim client = NewClient("Client livraison", "livraison9801@test.local")
+        Exec("UPDATE Client SET idZone = 1 WHERE idFournMag = @p0", client)
         Dim art = NewArticle("Veste livraison", 300, client)
         Dim bl = NewNote(1, client, "9801", Nothing, art, 2, 50D)
         Using f As New frmDetailBLClient()
@@ -26,11 +27,14 @@ Public Class NoteOrderTests
                                               Assert.Equal("600 g", Find(Of Label)(d, "lblPoids").Text)
                                               Answer("15")
                                               Click(d, "btChangeRemise")
-                                              OnShown(Of frmSelectZone)(Sub(z)
-                                                                            z.Controls.OfType(Of ListBox)().First().SelectedValue = 1
-                                                                            Click(z, "OK")
-                                                                        End Sub)
-                                              Click(d, "btRefreshTransport")
+                                              ' another zone than the client's (1), then the client's again
+                                              For Each zone In {2, 1}
+                                                  OnShown(Of frmSelectZone)(Sub(z)
+                                                                                z.Controls.OfType(Of ListBox)().First().SelectedValue = zone
+                                                                                Click(z, "OK")
+                                                                            End Sub)
+                                                  Click(d, "btRefreshTransport")
+                                              Next
                                               Assert.Equal(gTransportManager.GetPrice(1, 600D).ToString("c"), Find(Of Label)(d, "lblTransport").Text)
                                               ' mailed to the client's billing address
                                               OnShown(Of Syvoza.slTools.frmMailContent)(Sub(m) Click(m, "OK"))
