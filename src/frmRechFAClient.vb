@@ -699,8 +699,8 @@ Public Class frmRechFAClient
 #Region "ExportToPdf"
     ''' <summary>
     ''' Renders each checked invoice once to a temporary PDF, merges them in grid order, then
-    ''' deletes the temporary files in Finally. This also happens on cancel, since Exit Sub inside Try still
-    ''' runs Finally.
+    ''' deletes the temporary files in Finally. This also happens on cancel, since Exit Sub inside
+    ''' Try still runs Finally.
     ''' </summary>
     Private Sub ExportSelectionToPdf()
 
@@ -719,14 +719,13 @@ Public Class frmRechFAClient
         Dim idx As Integer = 0
         Dim outputFile As String
         Dim myStatusFrm As New frmStatus
-        Dim exportedIds As New List(Of Integer)
+        Dim exportedIds As New HashSet(Of Integer)
         Try
             For R As Integer = firstDataRow To lastDataRow
                 If CBool(fgResult(R, colDef.sel)) Then
                     ' The same invoice can appear on several due date rows; only the first checked
                     ' row is exported.
-                    If exportedIds.Contains(CInt(fgResult(R, colDef.id))) Then Continue For
-                    exportedIds.Add(CInt(fgResult(R, colDef.id)))
+                    If Not exportedIds.Add(CInt(fgResult(R, colDef.id))) Then Continue For
                     idx += 1
 
                     If CBool(fgResult(R, colDef.libre)) Then
