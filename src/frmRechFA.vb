@@ -91,8 +91,8 @@ Public Class frmRechFA
     ''' condition; FillGrid shows any nonzero etat as paid.
     ''' </summary>
     Private listEtatFactureClient() As ListItem = {New ListItem("<Tous>", -1), _
-                                        New ListItem("Non r" & Microsoft.VisualBasic.ChrW(233) & "gl" & Microsoft.VisualBasic.ChrW(233) & "e", 0), _
-                                        New ListItem("R" & Microsoft.VisualBasic.ChrW(233) & "gl" & Microsoft.VisualBasic.ChrW(233) & "e", 2)}
+                                        New ListItem("Non réglée", 0), _
+                                        New ListItem("Réglée", 2)}
 
 
     Public Overloads Function ShowDialog() As DialogResult
