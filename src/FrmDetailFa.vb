@@ -48,9 +48,7 @@ Public Class FrmDetailFa
     End Enum
 
     ''' <summary>
-    ''' Column indexes of fgCumulModel, with LastCol used as the column count. The Subtotal calls in
-    ''' FillModelGrid use the literal columns 7, 9 and 10, which are Qte, PAT and Poids, so
-    ''' inserting or reordering members moves those totals onto other columns. The header merge also
+    ''' Column indexes of fgCumulModel, with LastCol used as the column count. The header merge
     ''' assumes Fourn through Couleur are contiguous, and the total-row merges assume Numero through
     ''' Model are.
     ''' </summary>
@@ -429,29 +427,29 @@ Public Class FrmDetailFa
             pnlOther.Visible = True
             ' With both lists shown the panel is 339 wide and placed 354 from the right edge. For
             ' a form 900 wide the panel starts at 546 and gbResult is 537 wide.
-            pnlOther.Width = CInt(339) '339 = width echeance + width reglement + marges
-            pnlOther.Left = Me.Width - CInt(354)
-            gbResult.Width = Me.Width - CInt(363)
-            lstRegl.Left = CInt(160)
-            lblSoldeRegl.Left = CInt(160)
+            pnlOther.Width = 339 '339 = width echeance + width reglement + marges
+            pnlOther.Left = Me.Width - 354
+            gbResult.Width = Me.Width - 363
+            lstRegl.Left = 160
+            lblSoldeRegl.Left = 160
 
         ElseIf showEch And Not lstRegl.Visible Then
             ''Afficher juste la grille echeance.
             pnlOther.Visible = True
             ' A single list uses a 170-wide panel 185 from the right edge, and gbResult shrinks to
             ' Width − 196.
-            pnlOther.Width = CInt(170)
-            pnlOther.Left = Me.Width - CInt(185)
-            gbResult.Width = Me.Width - CInt(196)
+            pnlOther.Width = 170
+            pnlOther.Left = Me.Width - 185
+            gbResult.Width = Me.Width - 196
 
         ElseIf Not showEch And lstRegl.Visible Then
             ''Juste la grille reglement.
             pnlOther.Visible = True
-            pnlOther.Width = CInt(170)
-            pnlOther.Left = Me.Width - CInt(185)
-            gbResult.Width = Me.Width - CInt(196)
-            lstRegl.Left = CInt(3) '3 = left echeance + marge
-            lblSoldeRegl.Left = CInt(3)
+            pnlOther.Width = 170
+            pnlOther.Left = Me.Width - 185
+            gbResult.Width = Me.Width - 196
+            lstRegl.Left = 3 '3 = left echeance + marge
+            lblSoldeRegl.Left = 3
 
         Else
             ''Aucune grille à afficher. 
@@ -590,14 +588,13 @@ Public Class FrmDetailFa
             fgDetail.Cols.Item(ColDefBonDetail.NomFourn).Visible = False
             fgCumulModel.Cols.Item(ColDefModel.Fourn).Visible = False
         Else
-            ' Column 3 of fgResult is ColDef.IsAty, so the atypical flag is shown only for
-            ' commercial invoices.
-            fgResult.Cols.Item(3).Visible = False
+            ' The atypical flag is shown only for commercial invoices.
+            fgResult.Cols.Item(ColDef.IsAty).Visible = False
         End If
 
         fgDetail.Cols.Item(ColDefBonDetail.NumBL).Caption = _colNumCaption
         fgCumulModel.Cols.Item(ColDefModel.Numero).Caption = _colNumCaption
-        fgResult.Cols.Item(0).Caption = _colNumCaption
+        fgResult.Cols.Item(ColDef.Numero).Caption = _colNumCaption
 
         ' Totals are read-only here and change only through ChangeFactTot.
         UcBF.Enabled = False
@@ -745,11 +742,10 @@ Public Class FrmDetailFa
 
                 .Tree.Column = ColDefModel.Numero
 
-                ' Per-BL subtotals at level 1, grouped on the Numero column, for Qte (7), PAT (9)
-                ' and Poids (10).
-                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, 1, 7, "Total bon N°{0} du ")
-                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, 1, 9, "Total bon N°{0} du ")
-                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, 1, 10, "Total bon N°{0} du ")
+                ' Per-BL subtotals at level 1, grouped on the Numero column.
+                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, ColDefModel.Numero, ColDefModel.Qte, "Total bon N°{0} du ")
+                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, ColDefModel.Numero, ColDefModel.PAT, "Total bon N°{0} du ")
+                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, ColDefModel.Numero, ColDefModel.Poids, "Total bon N°{0} du ")
 
                 Dim c As Integer
                 ''Merger tout les noeuds
@@ -786,9 +782,9 @@ Public Class FrmDetailFa
 
             ' Grand totals for Qte, PAT and Poids form the last row of the grid. PostPrintGrid
             ' reads the total weight from that last row.
-            .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 0, -1, 7, "Total H.T.")
-            .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 0, -1, 9, "Total H.T.")
-            .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 0, -1, 10, "Total H.T.")
+            .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 0, -1, ColDefModel.Qte, "Total H.T.")
+            .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 0, -1, ColDefModel.PAT, "Total H.T.")
+            .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 0, -1, ColDefModel.Poids, "Total H.T.")
             .Rows.Item(.Rows.Count - 1).AllowMerging = True
             Dim cr2 As C1.Win.C1FlexGrid.CellRange = _
                     fgCumulModel.GetCellRange(.Rows.Count - 1, ColDefModel.Numero, .Rows.Count - 1, ColDefModel.Model)
@@ -1041,7 +1037,7 @@ Public Class FrmDetailFa
     Protected Overrides Sub PostFillGrid()
         If Not Visible Then
             initialTotal = UcBF.TotalTTC
-            initialQtt = CDec(0)
+            initialQtt = 0D
         End If
 
         MyBase.PostFillGrid()
@@ -1187,7 +1183,7 @@ Public Class FrmDetailFa
                                     String.Format("SELECT count(*) FROM FactureAvoir WHERE type = {0} AND numero = {1}", _
                                                    CInt(TypeFacture), intNewNum)) <> 0 Then
             SyvozaMessage.Show( _
-                     String.Format("Ce numéro est déjà utilisé dans une facture."), _
+                     "Ce numéro est déjà utilisé dans une facture.", _
                      "L'opération ne peut être effectuée", _
                      "Modification facture")
             Exit Sub
@@ -1199,17 +1195,17 @@ Public Class FrmDetailFa
     End Sub
 
     Private Sub ChangeMentionFacture()
-        Dim _newMention As String = cTools.GetMultilineInput( _
+        Dim newMention As String = cTools.GetMultilineInput( _
                                                    "Mention facture", _
                                                    If(_mention Is Nothing, _mentionDefaut, _mention), 500)
 
         ' In VB an empty string equals Nothing, so clearing the text also leaves the mention
         ' unchanged.
-        If _newMention = Nothing Then
+        If newMention = Nothing Then
             Exit Sub
         End If
 
-        _mention = _newMention
+        _mention = newMention
         dvBon(0)("mention") = _mention
     End Sub
 
@@ -1707,13 +1703,13 @@ Public Class FrmDetailFa
         If _printPoids Then
             ' Total weight comes from the grand-total row of fgCumulModel, in grams. From 1000 g
             ' it is printed in kg, e.g. 2500 g gives 2.50 Kg.
-            Dim plidTot As Double = CDbl(fgCumulModel.Item(fgCumulModel.Rows.Count - 1, ColDefModel.Poids))
+            Dim poidsTot As Double = CDbl(fgCumulModel.Item(fgCumulModel.Rows.Count - 1, ColDefModel.Poids))
 
             cp.NewLine(3)
-            If plidTot >= 1000 Then
-                cp.AddText(String.Format("Poids total: {0:#,##0.00} Kg", plidTot / 1000))
+            If poidsTot >= 1000 Then
+                cp.AddText(String.Format("Poids total: {0:#,##0.00} Kg", poidsTot / 1000))
             Else
-                cp.AddText(String.Format("Poids total: {0:#,##0} g", plidTot))
+                cp.AddText(String.Format("Poids total: {0:#,##0} g", poidsTot))
             End If
 
         End If
