@@ -221,7 +221,7 @@ Public Class frmRechFAClient
     Private Sub FilldvGrid(dv As C1.Data.C1DataView)
         Dim i As Integer
         Dim newRow As Row
-        Dim exp, mont, m As Double
+        Dim exp, mont, montHT As Double
         Dim isLibre As Boolean
         Dim sign As Integer = 1
         Dim checkedIds As New List(Of Integer)
@@ -254,7 +254,7 @@ Public Class frmRechFAClient
                 newRow(colDef.montantEch) = .Item("montantEch")
                 exp = .Item("totalPAExpediteur")
                 mont = .Item("montant")
-                m = .Item("montantHT")
+                montHT = .Item("montantHT")
 
                 ' Any type other than facture is treated as a credit note with sign -1.
                 ' MntFact/MntAvoir hold the unsigned amount, while HT, PAExp, balance and totals
@@ -266,17 +266,17 @@ Public Class frmRechFAClient
                     newRow(colDef.MntAvoir) = mont
                     sign = -1
                 End If
-                newRow(colDef.MntHT) = m * sign
+                newRow(colDef.MntHT) = montHT * sign
                 If Not isLibre Then
                     newRow(colDef.PAExp) = exp * sign
                     ' Margin is a ratio, not a difference: HT 150 over cost 100 gives 1.5. It is 0
                     ' when cost is 0, and it uses unsigned values, so credit notes also get a
                     ' positive ratio.
-                    newRow(colDef.marge) = CV.CMoney(If(exp = 0, 0.0, CV.CMoney(m / exp)))
+                    newRow(colDef.marge) = CV.CMoney(If(exp = 0, 0.0, CV.CMoney(montHT / exp)))
                 End If
                 ' The totals also include libre rows, even though their own cost and margin cells
                 ' stay empty.
-                totalMontantHT += m * sign
+                totalMontantHT += montHT * sign
                 totalPAExp += exp * sign
                 ' Paid invoices count as fully settled without querying their allocations.
                 If CByte(.Item("etat")) = EtatFactureClient.payee Then ' Facture réglée
@@ -286,11 +286,11 @@ Public Class frmRechFAClient
                     ' The nullable cast makes Sum return null instead of throwing when no
                     ' allocation exists; GetValueOrDefault turns that into 0. This runs one query
                     ' per unpaid row.
-                    Dim f = myDc.Regl_Facts.Where(Function(x) x.idFact = idFact).Sum(Function(x) CType(x.montant, Double?)).GetValueOrDefault()
-                    newRow(colDef.reglement) = f
+                    Dim allocated = myDc.Regl_Facts.Where(Function(x) x.idFact = idFact).Sum(Function(x) CType(x.montant, Double?)).GetValueOrDefault()
+                    newRow(colDef.reglement) = allocated
                     ' Settled amount is stored unsigned, the balance signed: a credit note of 80
                     ' with 30 allocated gives a balance of -50.
-                    newRow(colDef.soldeReglement) = (mont - f) * sign
+                    newRow(colDef.soldeReglement) = (mont - allocated) * sign
                 End If
                 newRow(colDef.idClient) = .Item("idDest")
                 newRow(colDef.mailClient) = .Item("emailFacturation")
@@ -318,7 +318,7 @@ Public Class frmRechFAClient
         MyBase.ComputeTotal()
         ' Overall margin is total HT over total cost: 1200 / 800 = 1.5. It is 0 when the total
         ' cost is 0.
-        fgResult(totalRow, colDef.marge) = CDbl(If(totalPAExp = 0, 0.0, totalMontantHT / totalPAExp))
+        fgResult(totalRow, colDef.marge) = If(totalPAExp = 0, 0.0, totalMontantHT / totalPAExp)
         Me.lblSoldeHT.Text = String.Format("Montant H.T.: {0:C} ", totalMontantHT)
         Me.lblGain.Text = String.Format("Gain: {0:C} ", totalMontantHT - totalPAExp)
         lblSolde.Value = CDbl(fgResult(totalRow, colDef.soldeReglement))
@@ -328,13 +328,13 @@ Public Class frmRechFAClient
             ' One row per payment with its amount and the sum of its allocations (0 when there are
             ' none). The join yields one row per allocation, each carrying the same sum; Distinct
             ' folds these into one.
-            Dim groupedInvoices = (From r In myDc.Reglement
+            Dim groupedPayments = (From r In myDc.Reglement
                                   Group Join f In myDc.Regl_Facts On r.id Equals f.idRegl Into reglFact = Group
                                   From ff In reglFact.DefaultIfEmpty
                                   Select r.id,
                                          r.idClient,
                                          r.montant,
-                                         paid = If(ff Is Nothing,
+                                         allocated = If(ff Is Nothing,
                                                    0D,
                                                    reglFact.Sum(Function(x) CDec(x.montant)))).Distinct
 
@@ -344,14 +344,14 @@ Public Class frmRechFAClient
                 For i = 0 To gClientSelector.SelectedElemList().Count - 1
                     ids.Add(CInt(gClientSelector.SelectedElemList().Item(i)("id")))
                 Next
-                groupedInvoices = From g In groupedInvoices Where ids.Contains(g.idClient)
+                groupedPayments = From g In groupedPayments Where ids.Contains(g.idClient)
             End If
             ' Non-zero count converts to True. The unallocated part of payments, e.g. 500 paid and
             ' 350 allocated, leaves 150 that is taken off the balance: 1000 becomes 850.
-            If groupedInvoices.Count() Then
-                Dim paid = groupedInvoices.Sum(Function(r) r.montant) - groupedInvoices.Sum(Function(r) r.paid)
-                Me.tTip.SetToolTip(lblSolde, String.Format("Inclus le solde des règlements: {0:c}", paid))
-                lblSolde.Value = CDbl(lblSolde.Value) - paid
+            If groupedPayments.Count() Then
+                Dim unallocated = groupedPayments.Sum(Function(r) r.montant) - groupedPayments.Sum(Function(r) r.allocated)
+                Me.tTip.SetToolTip(lblSolde, String.Format("Inclus le solde des règlements: {0:c}", unallocated))
+                lblSolde.Value = CDbl(lblSolde.Value) - unallocated
             End If
         End Using
     End Sub
@@ -422,17 +422,17 @@ Public Class frmRechFAClient
             SyvozaMessage.Show("Vous devez au moins sélectionner un bon.", "Règlements")
             Return
         End If
-        Dim checkedIndexes As New List(Of Integer)
+        Dim checkedIds As New List(Of Integer)
         Dim addCount As Integer = 0
         Using myDc As New dcReglementDataContext(gDBConfigMgr.cxString)
             For Each bon As Row In CheckedRows()
                 Dim idBon = CInt(bon.Item(colDef.id))
                 ' The same invoice can appear on several due date rows; only the first checked row
                 ' is used.
-                If checkedIndexes.Contains(idBon) Then
+                If checkedIds.Contains(idBon) Then
                     Continue For
                 End If
-                checkedIndexes.Add(idBon)
+                checkedIds.Add(idBon)
                 Dim newReglement As New Syvoza.Detail.dtBons2.ERegl.Reglement
                 With newReglement
                     .dateSaisie = Now.Date
