@@ -56,33 +56,32 @@ Public Class frmDetailFATot
             End If
         End If
 
-        Dim e As New cProcExec("UpdateFactTot")
-        e.AddParam("id", myIdFact)
-        e.AddParam("montant", lblTTC.Value)
-        e.AddParam("montantht", lblHT.Value)
+        Dim p As New cProcExec("UpdateFactTot")
+        p.AddParam("id", myIdFact)
+        p.AddParam("montant", lblTTC.Value)
+        p.AddParam("montantht", lblHT.Value)
 
         ' The procedure always gets tva1 to tva5. Missing amounts are sent as 0.
-        For Each i As Double In gTVAMgr.GetAmounts
+        For Each amount As Double In gTVAMgr.GetAmounts
             c += 1
-            e.AddParam("tva" + CStr(c), i)
+            p.AddParam("tva" + CStr(c), amount)
         Next
         While c < 5
             c += 1
-            e.AddParam("tva" + CStr(c), 0)
+            p.AddParam("tva" + CStr(c), 0)
         End While
 
         ' Rates are sent scaled by 100, so 0.05 goes out as 5. The transport amount is sent
         ' unscaled.
-        e.AddParam("remise", CDbl(tbPRemise.Value) * 100)
-        e.AddParam("escompte", CDbl(tbPEscompte.Value) * 100)
-        e.AddParam("taxePara", CDbl(tbPTP.Value) * 100)
-        e.AddParam("transportHT", (tbMTransport.Value))
-        e.AddParam("transportTVA", CDbl(tbPTransport.Value) * 100)
-        e.AddParam("tvaFixe", IIf(skipTVACalc, 1, 0))
+        p.AddParam("remise", CDbl(tbPRemise.Value) * 100)
+        p.AddParam("escompte", CDbl(tbPEscompte.Value) * 100)
+        p.AddParam("taxePara", CDbl(tbPTP.Value) * 100)
+        p.AddParam("transportHT", tbMTransport.Value)
+        p.AddParam("transportTVA", CDbl(tbPTransport.Value) * 100)
+        p.AddParam("tvaFixe", IIf(skipTVACalc, 1, 0))
 
-        e.Exec()
-        e.Dispose()
-        e = Nothing
+        p.Exec()
+        p.Dispose()
 
         If (typeFact = slBase.TypeFact.FactureClient Or typeFact = slBase.TypeFact.AvoirCli) Then
             cStatClient.AddStatFact(myIdFact)

@@ -109,10 +109,7 @@ Public Class frmFinSaisieFact
                     Next
                 End Using
             End If
-
-
-   
-            End If
+        End If
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
@@ -121,7 +118,7 @@ Public Class frmFinSaisieFact
         Select Case e.KeyCode
             Case Keys.F3
                 DispatchFact()
-                e.Handled = 1
+                e.Handled = True
         End Select
     End Sub
 
