@@ -71,7 +71,7 @@ Protected Overrides Sub PrintHeader()
         destInfo.FillAdressTable(table, cFournMagInfo.FillAddressTablePosition.Right)
         destInfo.AddClientFactInfo(table)
     Else
-        destInfo.FillClientLivrAdressTable(table, Me.tbNum.Text, Me.lblDate.Value, gGlobalOptions.LogoPosition <> LogoPos.NoADisplay)
+        destInfo.FillClientLivrAdressTable(table, Me.tbNum.Text, Me.lblDate.Value, gGlobalOptions.LogoPosition <> slBase.cGlobalOptions.PositionLogo.Absent)
     End If
     cp.AddElement(table)
     MyBase.PrintHeader()

@@ -205,7 +205,7 @@ Partial Public Class frmDetailBLClient
     Protected Overrides Sub PrintHeader()
         Dim adressTable As C1.C1Preview.RenderTable = cp.PrepareAdressHeader()
         sourceInfo.FillAdressTable(adressTable, cFournMagInfo.FillAddressTablePosition.backLine)
-        destInfo.FillClientLivrAdressTable(adressTable, tbNum.Text, CStr(lblDate.Value), (gGlobalOptions.LogoPosition <> -1))
+        destInfo.FillClientLivrAdressTable(adressTable, tbNum.Text, CStr(lblDate.Value), (gGlobalOptions.LogoPosition <> cGlobalOptions.PositionLogo.Absent))
         cp.AddElement(adressTable)
         MyBase.PrintHeader()
     End Sub

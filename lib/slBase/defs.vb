@@ -72,9 +72,6 @@ Namespace slBase
         Public gGlobalOptions As New cGlobalOptions()
         Public MyPoste As New cPoste()
         Public gAdminOptMgr As New cAdminOptMgr()
-        Public Enum LogoPos
-            NoADisplay = -1
-        End Enum
 
         ''' <summary>A setting of the host program's appSettings, or the default.</summary>
         Friend Function AppSetting(key As String, def As String) As String
