@@ -952,7 +952,7 @@ Public Class FrmDetailFa
 
         ' Payments exist only for client invoices; for other types the list stays empty and is
         ' hidden below.
-        If CType(typeDeBon, TypeBon) = TypeBon.BLCli Then
+        If typeDeBon = TypeBon.BLCli Then
             Using dc As New dcReglementDataContext(gDBConfigMgr.cxString)
                 Dim c = From r In dc.Reglement _
                         Join rf In dc.Regl_Facts On r.id Equals rf.idRegl _
