@@ -890,6 +890,9 @@ Public Class FrmDetailFa
 
         With fgDetail
             If .Cols.Item(ColDefBonDetail.NumBL).Visible Then
+                ' Each BL's rows together before the per-BL subtotals, as in FillModelGrid.
+                .Sort(C1.Win.C1FlexGrid.SortFlags.Ascending, ColDefBonDetail.IdLivr)
+
                 .Tree.Column = ColDefBonDetail.NumBL
 
                 .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 1, ColDefBonDetail.NumBL, ColDefBonDetail.Quantite, "Total bon N°{0} du ")

@@ -27,6 +27,9 @@ Public Class InvoiceDetailTests
     Public Sub InvoiceShowsNotesModelTotalAndBalanceAndSavesItsState()
         Dim client As Integer
         Dim fact = NewClientInvoice("9601", client)
+        ' a line of another model on the first note
+        Exec("INSERT INTO LigneBL (idLivr, idArt, qte, prixAchat) SELECT id, @p1, 1, 20 FROM LivraisonRetour WHERE idFact = @p0 AND numero = '96011'",
+             fact, NewArticle("Veste 9601", 200, client))
         NewPayment(client, 60D, fact, 60D)
         Exec("UPDATE FactureAvoir SET etat = 1, modeRegl = 2, dateFact = @p1 WHERE id = @p0", fact, Date.Today.AddDays(-40))
         ' Fermer on the unchanged invoice (dated before today) asks nothing
@@ -45,16 +48,22 @@ Public Class InvoiceDetailTests
                                         Assert.Equal({"96011", "96012"}, Column(Find(Of C1FlexGrid)(d, "fgResult"), 0).OrderBy(Function(n) n))
                                         Dim m = Find(Of C1FlexGrid)(d, "fgCumulModel")
                                         Assert.Equal("Total H.T.", CStr(m(m.Rows.Count - 1, 1)))
-                                        Assert.Equal(200.0, CDbl(m(m.Rows.Count - 1, 9)), 2)
+                                        Assert.Equal(220.0, CDbl(m(m.Rows.Count - 1, 9)), 2)
                                         Assert.Contains((180).ToString("c"), Find(Of Label)(d, "lblSoldeRegl").Text)
-                                        ' printed with its articles: a subtotal per note, under the note's number
+                                        ' printed with its articles: a subtotal per note, under the note's number, even when the
+                                        ' database gives the lines by model (it gives them in no set order), so that the notes interleave
+                                        CType(d.GetType().GetProperty("dvDetFactArt", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(d),
+                                              C1.Data.C1DataView).Sort = "nomMod, idLivr"
                                         OnShown(Of FrmPrintFactOptions)(Sub(o)
                                                                             Find(Of RadioButton)(o, "rbListArt").Checked = True
                                                                             Click(o, "btOK")
                                                                         End Sub)
                                         OnShown(Of PrintPreviewDialog)(Sub(p) p.Close())
                                         Click(d, "btPrint")
-                                        Assert.Contains(Column(Find(Of C1FlexGrid)(d, "fgDetail"), 1), Function(c) c IsNot Nothing AndAlso c.StartsWith("Total bon N°96011 du"))
+                                        Dim a = Find(Of C1FlexGrid)(d, "fgDetail")
+                                        Assert.Equal({"96011 3 120", "96012 2 100"},
+                                                     Enumerable.Range(1, a.Rows.Count - 1).Where(Function(r) CStr(a(r, 1)) Like "Total bon N°*").
+                                                         Select(Function(r) CStr(a(r, 1)).Substring(12, 5) & " " & CDbl(a(r, 10)) & " " & CDbl(a(r, 14))))
                                         Find(Of ComboBox)(d, "cbEtat").SelectedValue = 2
                                         Click(d, "btOK")
                                     End Sub)
